@@ -81,14 +81,14 @@ Public Class frmConectarBD
 
 
     Private Sub cmdProbar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdProbar.Click
-        BDServerGranGardano = txtServidorGranGardano.Text
-        BDNameGranGardano = txtNombreBDGranGardano.Text
-        BDUserGranGardano = txtUsuarioGranGardano.Text
-        BDpassGranGardano = txtPasswordGranGardano.Text
+        BDServerTelreLia = txtServidorGranGardano.Text
+        BDNameTelreLia = txtNombreBDGranGardano.Text
+        BDUserTelreLia = txtUsuarioGranGardano.Text
+        BDpassTelreLia = txtPasswordGranGardano.Text
 
-        CadenaConexGranGardano = "Data Source=" & BDServerGranGardano & ";Initial Catalog=" & BDNameGranGardano & ";User ID =" & BDUserGranGardano & ";Password=" & BDpassGranGardano & ""
+        CadenaConexTelreLia = "Data Source=" & BDServerTelreLia & ";Initial Catalog=" & BDNameTelreLia & ";User ID =" & BDUserTelreLia & ";Password=" & BDpassTelreLia & ""
 
-        If ProbarConexion(CadenaConexGranGardano) = False Then
+        If ProbarConexion(CadenaConexTelreLia) = False Then
             MsgBox("ERROR: conectando con la base de datos. Verifique.", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly)
             Me.rdbEstacion.Enabled = False
             Me.rdbServer.Enabled = False
@@ -126,13 +126,14 @@ Public Class frmConectarBD
         SaveSetting("Garrarix_Vysor", "Counts", "Usuario", "MASTER") 'Usuarios del Sistema
         SaveSetting("Garrarix_Vysor", "Counts", "Clave", "0000") 'Claves del Sistema
 
-        HacerQuery("ALTER TABLE SADEPO ADD Inactivo smallint NOT NULL DEFAULT (0)", CadenaConexGranGardano)
+        HacerQuery("ALTER TABLE SADEPO ADD Inactivo smallint NOT NULL DEFAULT (0)", CadenaConexTelreLia)
         MsgBox("Se conecto correctamente a la Base de Datos...", MsgBoxStyle.Information + MsgBoxStyle.OkOnly)
 
 
-        Dim f As New frmVisordePrecios
+        Dim f As frmVisordePrecios = frmVisordePrecios
         Me.Hide()
         f.ShowDialog()
+        Me.Close()
 
     End Sub
 

@@ -13,9 +13,9 @@ Public Class frmConfiImagen
         ' Quotes are doubled for the SQL literal; 1 searches the code, any other value the
         ' description.
         If op = 1 Then
-            dt = HacerQuery("SELECT CodProd,Descrip FROM SAPROD WHERE CodProd LIKE '%" & Replace(busqueda, "'", "''") & "%' ", CadenaConexGranGardano)
+            dt = HacerQuery("SELECT CodProd,Descrip FROM SAPROD WHERE CodProd LIKE '%" & Replace(busqueda, "'", "''") & "%' ", CadenaConexTelreLia)
         Else
-            dt = HacerQuery("SELECT CodProd,Descrip FROM SAPROD WHERE Descrip LIKE '%" & Replace(busqueda, "'", "''") & "%' ", CadenaConexGranGardano)
+            dt = HacerQuery("SELECT CodProd,Descrip FROM SAPROD WHERE Descrip LIKE '%" & Replace(busqueda, "'", "''") & "%' ", CadenaConexTelreLia)
 
         End If
         Return dt
@@ -31,7 +31,7 @@ Public Class frmConfiImagen
 
         Dim dt As DataTable
         dt = New DataTable
-        dt = HacerQuery("SELECT CodProd,Descrip FROM SAPROD Order By Descrip ", CadenaConexGranGardano)
+        dt = HacerQuery("SELECT CodProd,Descrip FROM SAPROD Order By Descrip ", CadenaConexTelreLia)
         ' With no products the search controls stay disabled and the grid is left as it was.
         If dt.Rows.Count > 0 Then
             RadioButton1.Enabled = True

@@ -240,7 +240,7 @@ Public Class frmParametros
 
                 ' Single quotes in the code are doubled so they stay inside the SQL string
                 ' literal.
-                Maruja = BaseDatos.HacerQuery("UPDATE SADEPO SET Inactivo='" & varValor & "' where CodUbic='" & Replace(varCodigoDEPO, "'", "''") & "'", CadenaConexGranGardano)
+                Maruja = BaseDatos.HacerQuery("UPDATE SADEPO SET Inactivo='" & varValor & "' where CodUbic='" & Replace(varCodigoDEPO, "'", "''") & "'", CadenaConexTelreLia)
             Next
         End If
         ' The viewer grid is emptied only after all warehouse updates have been sent.
@@ -390,7 +390,7 @@ Public Class frmParametros
     Private Sub cargargrid()
         Dim data1 As New DataTable
         data1 = New DataTable
-        data1 = BaseDatos.HacerQuery("SELECT * FROM SADEPO ", CadenaConexGranGardano)
+        data1 = BaseDatos.HacerQuery("SELECT * FROM SADEPO ", CadenaConexTelreLia)
 
         If data1.Rows.Count > 0 Then
             DataGridView1.Rows.Clear()

@@ -28,7 +28,7 @@ namespace IXVEVO.DeviceAutomation.Dune
 
         public EngineWorkingMode GetEngineWorkingMode()
         {
-            string resultString = this._udw.DiagnosticDriver.mainApp.getEngineWorkingMode();
+            string resultString = this._udw.mainApp.DiagnosticDriver.getEngineWorkingMode();
             // Only the text after the last colon is kept, with line breaks trimmed first. For
             // example, "Mode:MECHLESS\r\n" gives "MECHLESS".
             resultString = resultString.Trim(new char[] { '\r', '\n' });
@@ -47,7 +47,7 @@ namespace IXVEVO.DeviceAutomation.Dune
         public bool SetEngineWorkingMode(EngineWorkingMode mode)
         {
             string engineWorkingModeString = mode.GetDescription();
-            string result = this._udw.DiagnosticDriver.mainApp.setEngineWorkingMode(engineWorkingModeString);
+            string result = this._udw.mainApp.DiagnosticDriver.setEngineWorkingMode(engineWorkingModeString);
 
             // Success is only a reply containing "APIResult:OK"; any other reply returns false.
             if (result.Contains("APIResult:OK"))

@@ -24,6 +24,46 @@ namespace IXVEVO.DeviceAutomation.Jedi
 
 
         /// <summary>
+        /// Asks the OXPd UI Configuration service for the look-and-feel and builds the matching
+        /// device: a Windjammer or four-line look-and-feel gives that device, anything else Omni.
+        /// A service that does not answer throws DeviceCommunicationException, so a caller can try
+        /// another family.
+        /// </summary>
+        public IDevice Create(DeviceConstructionParameterCollection parameters)
+        {
+            if (parameters == null) { throw new ArgumentNullException(nameof(parameters)); }
+
+            string address = parameters.GetAddress().StringAddress;
+
+            // No device exists yet to configure certificate acceptance, so it is done here before
+            // the first HTTPS call.
+            NetworkConfiguration.ConfigureCertificateAcceptance();
+
+            var client = new OxpdUIConfigurationClient(address) { AdminPassword = parameters.GetAdminPassword() };
+            UIProfile profile;
+            try
+            {
+                profile = CallProxy(address, client.GetUIProfile);
+            }
+            finally
+            {
+                client.Abort();
+            }
+
+            if (_windjammerLookAndFeel.Contains(profile.LookAndFeel))
+            {
+                return new JediWindjammerDevice(parameters);
+            }
+
+            if (_fourLineLookAndFeel.Contains(profile.LookAndFeel))
+            {
+                return new JediFourLineDevice(parameters);
+            }
+
+            return new JediOmniDevice(parameters);
+        }
+
+        /// <summary>
         /// Catch order matters. FaultException, both security exceptions and
         /// EndpointNotFoundException all derive from CommunicationException, so they must come
         /// before its handler or the code does not compile. The FaultException branch keeps only

@@ -1,4 +1,4 @@
-namespace IXVEVO.DeviceAutomation.Oz
+namespace IXVEVO.DeviceAutomation
 {
     /// <summary>
     /// Contract for running a script in the device browser and returning its result as a string.

@@ -1,6 +1,3 @@
-using IXVEVO.DeviceAutomation.Phoenix.Snmp;
-using SnmpSharpNet;
-
 namespace IXVEVO.DeviceAutomation.Phoenix
 {
     /// <summary>

@@ -354,7 +354,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
             // Polls the full screen info until a widget's id matches exactly, ignoring case.
             // Returns null when waitTime runs out.
             var widget = Wait.ForNotNull(
-                () => this.GetScreenInfo().Widgets.FirstOrDefault(n => StringMatcher.IsMatch(widgetId, n.Id, StringMatch.Exact, caseInsensitive: true)),
+                () => this.GetScreenInfo().Widgets.FirstOrDefault(n => StringMatcher.IsMatch(widgetId, n.Id, StringMatch.Exact, ignoreCase: true)),
                 waitTime);
 
 		    return widget;
@@ -406,7 +406,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
 			Logger.Debug($"Waiting for screen with id = {identifier}.");
 			// Matches by Contains against the legacy id only, so waiting for "Copy" also succeeds
 			// on a screen whose id is "CopyOptions".
-			return Wait.ForTrue(() => StringMatcher.IsMatch(identifier, this.ActiveScreenId(), StringMatch.Contains, caseInsensitive: true), waitTime);
+			return Wait.ForTrue(() => StringMatcher.IsMatch(identifier, this.ActiveScreenId(), StringMatch.Contains, ignoreCase: true), waitTime);
 		}
 
 		/// <summary>
@@ -418,7 +418,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
 		public bool WaitForActiveScreenLabel(string label, TimeSpan waitTime)
 		{
 			Logger.Debug($"Waiting for screen {label}.");
-			return Wait.ForTrue(() => StringMatcher.IsMatch(label, this.ActiveScreenLabel(), StringMatch.Contains, caseInsensitive: true), waitTime);
+			return Wait.ForTrue(() => StringMatcher.IsMatch(label, this.ActiveScreenLabel(), StringMatch.Contains, ignoreCase: true), waitTime);
 		}
 
 		/// <summary>
@@ -432,7 +432,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
 			Logger.Debug($"Waiting for screen ID {screenId}.");
 			// Unlike WaitForActiveScreenId, this checks every ScreenId in the message, and the
 			// match must be exact.
-			return Wait.ForTrue(() => StringMatcher.HasMatch(screenId, this.GetScreenInfo().ScreenIds, StringMatch.Exact, caseInsensitive: true), waitTime);
+			return Wait.ForTrue(() => StringMatcher.HasMatch(screenId, this.GetScreenInfo().ScreenIds, StringMatch.Exact, ignoreCase: true), waitTime);
 		}
 
 		/// <summary>
@@ -445,7 +445,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
 		public bool WaitForScreenId(string screenId, StringMatch match, TimeSpan waitTime)
 		{
 			Logger.Debug($"Waiting for screen ID {screenId}.");
-			return Wait.ForTrue(() => StringMatcher.HasMatch(screenId, this.GetScreenInfo().ScreenIds, match, caseInsensitive: true), waitTime);
+			return Wait.ForTrue(() => StringMatcher.HasMatch(screenId, this.GetScreenInfo().ScreenIds, match, ignoreCase: true), waitTime);
 		}
 
 		/// <summary>
@@ -459,7 +459,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
 			Logger.Debug($"Waiting for screen {screenLabel}.");
 			// The labels checked are the ';'-split parts, so "Copy" matches an element holding
 			// "Home;Copy".
-			return Wait.ForTrue(() => StringMatcher.HasMatch(screenLabel, this.GetScreenInfo().ScreenLabels, StringMatch.Exact, caseInsensitive: true), waitTime);
+			return Wait.ForTrue(() => StringMatcher.HasMatch(screenLabel, this.GetScreenInfo().ScreenLabels, StringMatch.Exact, ignoreCase: true), waitTime);
 		}
 
 		/// <summary>
@@ -472,7 +472,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
 		public bool WaitForScreenLabel(string screenLabel, StringMatch match, TimeSpan waitTime)
 		{
 			Logger.Debug($"Waiting for screen {screenLabel}.");
-			return Wait.ForTrue(() => StringMatcher.HasMatch(screenLabel, this.GetScreenInfo().ScreenLabels, match, caseInsensitive: true), waitTime);
+			return Wait.ForTrue(() => StringMatcher.HasMatch(screenLabel, this.GetScreenInfo().ScreenLabels, match, ignoreCase: true), waitTime);
 		}
 
 		/// <summary>
@@ -485,7 +485,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
 		{
 			Logger.Debug($"Waiting for screen {screenLabel}.");
 			// Despite the name, there is no polling: the current screen is checked exactly once.
-			var isFound = StringMatcher.HasMatch(screenLabel, this.GetScreenInfo().ScreenLabels, match, caseInsensitive: true);
+			var isFound = StringMatcher.HasMatch(screenLabel, this.GetScreenInfo().ScreenLabels, match, ignoreCase: true);
 			return isFound;
 		}
 
@@ -555,7 +555,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
 			Logger.Debug($"Waiting for widget {widgetId}.");
 			var screenInfo = this.GetScreenInfo();
 			// One snapshot only; ids match exactly, ignoring case.
-			var widget = screenInfo.Widgets.FirstOrDefault(n => StringMatcher.IsMatch(widgetId, n.Id, StringMatch.Exact, caseInsensitive: true));
+			var widget = screenInfo.Widgets.FirstOrDefault(n => StringMatcher.IsMatch(widgetId, n.Id, StringMatch.Exact, ignoreCase: true));
 			return widget;
 		}
         
@@ -582,7 +582,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
 		{
 			Logger.Debug($"Waiting for screen {label}.");
 			// Single check using Contains against the legacy label; no waiting.
-			var isFound = StringMatcher.IsMatch(label, this.ActiveScreenLabel(), StringMatch.Contains, caseInsensitive: true);
+			var isFound = StringMatcher.IsMatch(label, this.ActiveScreenLabel(), StringMatch.Contains, ignoreCase: true);
 			return isFound;
 		}
         
@@ -595,7 +595,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
 		{
 			Logger.Debug($"Waiting for screen ID {screenId}.");
 			// Single check over all screen ids, exact and ignoring case; no waiting.
-			var isFound = StringMatcher.HasMatch(screenId, this.GetScreenInfo().ScreenIds, StringMatch.Exact, caseInsensitive: true);
+			var isFound = StringMatcher.HasMatch(screenId, this.GetScreenInfo().ScreenIds, StringMatch.Exact, ignoreCase: true);
 			return isFound;
 		}
         
@@ -608,7 +608,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
 		{
 			Logger.Debug($"Waiting for screen {screenLabel}.");
 			// Single exact, case-insensitive check over the ';'-split labels; no waiting.
-			var isFound = StringMatcher.HasMatch(screenLabel, this.GetScreenInfo().ScreenLabels, StringMatch.Exact, caseInsensitive: true);
+			var isFound = StringMatcher.HasMatch(screenLabel, this.GetScreenInfo().ScreenLabels, StringMatch.Exact, ignoreCase: true);
 			return isFound;
 		}
 

@@ -11,6 +11,10 @@ namespace IXVEVO.DeviceAutomation.Sirius
         Unknown = 0,
         Latte = 1,
         Chai = 2,
-        Mocha = 3
+        Mocha = 3,
+        /// <summary>
+        /// The generation of a device that reports no known theme.
+        /// </summary>
+        Sirius = 4
     }
 }

@@ -53,7 +53,7 @@ namespace IXVEVO.DeviceAutomation.Dune.QmlTest
             {
                 // Resolved at run time through dynamic, so a missing member shows up as a runtime
                 // binder exception rather than a compile error.
-                dynamic behavior = _server._udw.KeyHandler.mainUiApp;
+                dynamic behavior = _server._udw.mainUiApp.KeyHandler;
                 behavior.setKeyPress("ENTER");
             }
             else
@@ -74,7 +74,7 @@ namespace IXVEVO.DeviceAutomation.Dune.QmlTest
                 {
                     key = "UP";
                 }
-                dynamic behavior = _server._udw.KeyHandler.mainUiApp;
+                dynamic behavior = _server._udw.mainUiApp.KeyHandler;
                 behavior.setKeyPress(key);
             }
             else
@@ -153,7 +153,7 @@ namespace IXVEVO.DeviceAutomation.Dune.QmlTest
         {
             if (_server.UIType().ToUpperInvariant() == "PROSELECT" && _server.UITheme().ToUpperInvariant() == "HYBRIDTHEME")
             {
-                dynamic behavior = _server._udw.KeyHandler.mainUiApp;
+                dynamic behavior = _server._udw.mainUiApp.KeyHandler;
                 behavior.setKeyPress("UP");
             }
         }
@@ -162,7 +162,7 @@ namespace IXVEVO.DeviceAutomation.Dune.QmlTest
         {
             if (_server.UIType().ToUpperInvariant() == "PROSELECT" && _server.UITheme().ToUpperInvariant() == "HYBRIDTHEME")
             {
-                dynamic behavior = _server._udw.KeyHandler.mainUiApp;
+                dynamic behavior = _server._udw.mainUiApp.KeyHandler;
                 behavior.setKeyPress("DOWN");
             }
         }
@@ -171,7 +171,7 @@ namespace IXVEVO.DeviceAutomation.Dune.QmlTest
         {
             if (_server.UIType().ToUpperInvariant() == "PROSELECT" && _server.UITheme().ToUpperInvariant() == "HYBRIDTHEME")
             {
-                dynamic behavior = _server._udw.KeyHandler.mainUiApp;
+                dynamic behavior = _server._udw.mainUiApp.KeyHandler;
                 behavior.setKeyPress("LEFT");
             }
         }
@@ -180,7 +180,7 @@ namespace IXVEVO.DeviceAutomation.Dune.QmlTest
         {
             if (_server.UIType().ToUpperInvariant() == "PROSELECT" && _server.UITheme().ToUpperInvariant() == "HYBRIDTHEME")
             {
-                dynamic behavior = _server._udw.KeyHandler.mainUiApp;
+                dynamic behavior = _server._udw.mainUiApp.KeyHandler;
                 behavior.setKeyPress("RIGHT");
             }
         }
@@ -189,7 +189,7 @@ namespace IXVEVO.DeviceAutomation.Dune.QmlTest
         {
             if (_server.UIType().ToUpperInvariant() == "PROSELECT" && _server.UITheme().ToUpperInvariant() == "HYBRIDTHEME")
             {
-                dynamic behavior = _server._udw.KeyHandler.mainUiApp;
+                dynamic behavior = _server._udw.mainUiApp.KeyHandler;
                 behavior.setKeyPress("BACK");
             }
         }
@@ -198,7 +198,7 @@ namespace IXVEVO.DeviceAutomation.Dune.QmlTest
         {
             if (_server.UIType().ToUpperInvariant() == "PROSELECT" && _server.UITheme().ToUpperInvariant() == "HYBRIDTHEME")
             {
-                dynamic behavior = _server._udw.KeyHandler.mainUiApp;
+                dynamic behavior = _server._udw.mainUiApp.KeyHandler;
                 behavior.setKeyPress("HOME");
             }
         }
@@ -207,7 +207,7 @@ namespace IXVEVO.DeviceAutomation.Dune.QmlTest
         {
             if (_server.UIType().ToUpperInvariant() == "PROSELECT" && _server.UITheme().ToUpperInvariant() == "HYBRIDTHEME")
             {
-                dynamic behavior = _server._udw.KeyHandler.mainUiApp;
+                dynamic behavior = _server._udw.mainUiApp.KeyHandler;
                 behavior.setKeyPress("CANCEL");
             }
         }
@@ -216,7 +216,7 @@ namespace IXVEVO.DeviceAutomation.Dune.QmlTest
         {
             if (_server.UIType().ToUpperInvariant() == "PROSELECT" && _server.UITheme().ToUpperInvariant() == "HYBRIDTHEME")
             {
-                dynamic behavior = _server._udw.KeyHandler.mainUiApp;
+                dynamic behavior = _server._udw.mainUiApp.KeyHandler;
                 behavior.setKeyPress("ENTER");
             }
         }

@@ -154,6 +154,9 @@ namespace IXVEVO.DeviceAutomation.Dune.UDW
                     }
                 }
             }
+
+            // The QML test server is not in the API list; its operations name the app they go to.
+            dictionary["SpiceTestServer"] = new SpiceTestServer();
         }
 
     }

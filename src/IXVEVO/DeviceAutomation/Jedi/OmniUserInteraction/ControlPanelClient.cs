@@ -21,6 +21,15 @@ namespace IXVEVO.DeviceAutomation.Jedi.OmniUserInteraction
             set { ClientCredentials.UserName.Password = value; }
         }
 
+        /// <summary>
+        /// The mode gives the binding and the endpoint; the user name is always "admin".
+        /// </summary>
+        public ControlPanelClient(string address, ControlPanelClientMode mode) : base(mode.CreateDefaultBinding(), mode.BuildEndpointAddress(address))
+        {
+            Address = address;
+            ClientCredentials.UserName.UserName = "admin";
+        }
+
         public void TypeOnPhysicalKeyboard(string textToType, bool ensureActivity)
         {
             LogMethodCall(new object[] { textToType, ensureActivity });

@@ -25,6 +25,15 @@ namespace IXVEVO.DeviceAutomation.Jedi.RemoteUserInterface
             set { ClientCredentials.UserName.Password = value; }
         }
 
+        /// <summary>
+        /// The mode gives the binding and the endpoint; the user name is always "admin".
+        /// </summary>
+        public RemoteUserInterfaceClient(string address, RemoteUserInterfaceClientMode mode) : base(mode.CreateDefaultBinding(), mode.BuildEndpointAddress(address))
+        {
+            Address = address;
+            ClientCredentials.UserName.UserName = "admin";
+        }
+
         public void Press(string controlName)
         {
             LogMethodCall(new object[] {controlName});

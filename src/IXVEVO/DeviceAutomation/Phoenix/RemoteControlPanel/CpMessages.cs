@@ -338,12 +338,4 @@ namespace IXVEVO.DeviceAutomation.Phoenix.RemoteControlPanel
             _ledInfo = ledInfo;
         }
     }
-
-    /// <summary>
-    /// The request has no body members; the wrapper element alone selects the operation.
-    /// </summary>
-    [MessageContract(IsWrapped = true, WrapperName = "cpGetLocStringsOnDisplay", WrapperNamespace = "urn:wsdisp")]
-    public sealed class LocalizedStringsRequest
-    {
-    }
 }

@@ -1,0 +1,155 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Runtime.CompilerServices;
+using System.Text;
+using System.Threading.Tasks;
+using System.Xml.Linq;
+using IXVEVO.DeviceAutomation;
+using IXVEVO.DeviceAutomation.Dune;
+using IXVEVO.DeviceAutomation.Jedi;
+using Xunit;
+
+namespace Visor.Tests
+{
+    /// <summary>
+    /// Rules of the core types the device jobs rest on.
+    /// </summary>
+    public class CoreTests
+    {
+        [Theory]
+        [InlineData("127.0.0.11", "127.0.0.11")]
+        [InlineData("printer.example", null)]
+        public void DeviceNetworkAddress_KeepsTheTextAndParsesOnlyIPAddresses(string address, string expectedIP)
+        {
+            var parsed = new DeviceNetworkAddress(address);
+
+            Assert.Equal(address, parsed.StringAddress);
+            Assert.Equal(expectedIP, parsed.IPAddress?.ToString());
+        }
+
+        [Fact]
+        public void DeviceNetworkAddress_MalformedIPAddress_ThrowsFormatException()
+        {
+            Assert.Throws<FormatException>(() => new DeviceNetworkAddress("10.0.0.300"));
+        }
+
+        [Fact]
+        public void ParameterCollection_GivesAddressAndPassword_BesideFamilyParameters()
+        {
+            var parameters = new DeviceConstructionParameterCollection("127.0.0.11", null)
+            {
+                new JediDebugAddressParameter("127.0.0.99")
+            };
+
+            Assert.Equal("127.0.0.11", parameters.GetAddress().StringAddress);
+            Assert.Null(parameters.GetAdminPassword());
+            Assert.Equal("127.0.0.99", parameters.OfType<JediDebugAddressParameter>().Single().Value.ToString());
+            Assert.Equal("admin", new DeviceConstructionParameterCollection(IPAddress.Loopback, "admin").GetAdminPassword());
+        }
+
+        [Fact]
+        public void GetByDescription_MatchesTheDescription_CaseOnlyWhenAsked()
+        {
+            Assert.Equal(DuneEngineManager.EngineWorkingMode.Mechless, "mechless".GetByDescription<DuneEngineManager.EngineWorkingMode>(true));
+            Assert.Equal("MECHLESS", DuneEngineManager.EngineWorkingMode.Mechless.GetDescription());
+            Assert.Throws<ArgumentException>(() => "mechless".GetByDescription<DuneEngineManager.EngineWorkingMode>(false));
+        }
+
+        [Fact]
+        public async Task HttpMessenger_SendsPayloadWithBasicCredential_AndLetsAnErrorStatusThrowWebException()
+        {
+            var port = FreePort();
+            using (var listener = new HttpListener())
+            {
+                listener.Prefixes.Add($"http://127.0.0.1:{port}/");
+                listener.AuthenticationSchemes = AuthenticationSchemes.Basic;
+                listener.Start();
+                var messenger = new HttpMessenger
+                {
+                    ContentType = "text/xml",
+                    Credential = new NetworkCredential("admin", "secret"),
+                    Expect100Continue = false
+                };
+
+                var served = Task.Run(() =>
+                {
+                    var context = listener.GetContext();
+                    var identity = (HttpListenerBasicIdentity)context.User.Identity;
+                    var body = new StreamReader(context.Request.InputStream).ReadToEnd();
+                    Reply(context, 200, "ok");
+                    return $"{context.Request.HttpMethod} {identity.Name}:{identity.Password} {body}";
+                });
+                var response = HttpMessenger.ExecuteRequest(
+                    messenger.BuildRequest(new Uri($"http://127.0.0.1:{port}/a"), HttpVerb.Post, new XElement("Key", "home")));
+
+                Assert.Equal("ok", response.Body);
+                Assert.Equal("POST admin:secret <Key>home</Key>", await served);
+
+                var failing = Task.Run(() => Reply(listener.GetContext(), 500, "fault"));
+                var error = Assert.Throws<WebException>(() =>
+                    HttpMessenger.ExecuteRequest(messenger.BuildRequest(new Uri($"http://127.0.0.1:{port}/b"), HttpVerb.Get)));
+                await failing;
+                Assert.Equal(HttpStatusCode.InternalServerError, ((HttpWebResponse)error.Response).StatusCode);
+            }
+        }
+
+        [Fact]
+        public void DeviceSnmp_ReadsTheDeviceTableOfTheStandIns()
+        {
+            const string address = "127.0.0.7";
+            var script = "import sys, time, oids, snmp; "
+                         + "snmp.start_snmp(sys.argv[1], oids.device_table('.1.3.6.1.4.1.11.2.3.9.1.2.84', 'Model', 'X1', 'SN1', 'R1', '20240101')); "
+                         + "print('ready', flush=True); time.sleep(60)";
+            var start = new ProcessStartInfo("python3", $"-c \"{script}\" {address}")
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true,
+                WorkingDirectory = Path.Combine(RepositoryRoot(), "stubs", "printers")
+            };
+            using (var agent = Process.Start(start))
+            {
+                try
+                {
+                    Assert.Equal("ready", agent.StandardOutput.ReadLine());
+                    var snmp = new Snmp(address, true);
+
+                    Assert.Equal(".1.3.6.1.4.1.11.2.3.9.1.2.84", DeviceSnmp.GetDeviceId(snmp));
+                    Assert.Equal("X1", DeviceSnmp.GetModelNumber(snmp));
+                    Assert.Equal(DeviceStatus.Running, DeviceSnmp.GetDeviceStatus(snmp));
+                    Assert.Equal(PowerState.Awake, DeviceSnmp.GetPowerState(snmp));
+                }
+                finally
+                {
+                    agent.Kill();
+                    agent.WaitForExit();
+                }
+            }
+        }
+
+        private static void Reply(HttpListenerContext context, int status, string body)
+        {
+            var bytes = Encoding.UTF8.GetBytes(body);
+            context.Response.StatusCode = status;
+            context.Response.OutputStream.Write(bytes, 0, bytes.Length);
+            context.Response.Close();
+        }
+
+        private static int FreePort()
+        {
+            var probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            var port = ((IPEndPoint)probe.LocalEndpoint).Port;
+            probe.Stop();
+            return port;
+        }
+
+        private static string RepositoryRoot([CallerFilePath] string path = null)
+        {
+            return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(path), "..", ".."));
+        }
+    }
+}
