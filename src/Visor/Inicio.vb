@@ -32,7 +32,7 @@ Module Inicio
         Dim vencimiento As String = GetSetting("Garrarix_Vysor", "Counts", "FechaVencimientoWEB", "")
         If vencimiento = "" Then Return False
 
-        FechaDiaWEB = BuscarFechaLocal()
+        FechaDiaWEB = Format(BuscarFechaLocal(), "yyyy-MM-dd")
         FechaVencimientoWEB = CDate(vencimiento)
         varDiasActivos = DateDiff(DateInterval.Day, FechaDiaWEB, FechaVencimientoWEB)
         Return varDiasActivos > 0

@@ -208,7 +208,7 @@ Module ModulePrincipal
 
             Catch ex As Exception
                 objStreamReader.Close()
-                My.Computer.FileSystem.DeleteFile(varRutaArchivo, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                System.IO.File.Delete(varRutaArchivo)
                 Dim frmconfigLIC As New frmActivarSistema
                 MsgBox("Violación de Contrato de Licencia. Debe activar el Sistema.", MsgBoxStyle.Critical)
                 frmconfigLIC.ShowDialog()

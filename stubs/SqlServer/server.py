@@ -5,6 +5,8 @@ Speaks enough TDS 7.4 for SqlClient: PRELOGIN (answered without encryption), LOG
 checked against one login (a wrong one is refused with error 18456, as SQL Server does),
 SQL batches and sp_executesql RPCs. Every statement runs for real on SQLite, with
 GETDATE() added; the accounting database starts from schema.sql beside this file.
+Results come back as int, smallint, bigint, float (DECIMAL columns too), datetime or nvarchar
+(VARCHAR columns too).
 
     python3 stubs/SqlServer/server.py [--port 1433] [--db FILE] [--catalog VISOR]
                                       [--user sa] [--password Visor2026]
@@ -29,7 +31,8 @@ TYPEINFO = {'int': b'\x26\x04', 'smallint': b'\x26\x02', 'bigint': b'\x26\x08',
 INT_SIZE = {'int': 4, 'smallint': 2, 'bigint': 8}
 # Declared column types SQLite hands back tagged (see open_db), so a result keeps them.
 DECLARED = {'smallint': 'smallint', 'int': 'int', 'integer': 'int', 'bigint': 'bigint',
-            'float': 'float', 'real': 'float', 'datetime': 'datetime', 'nvarchar': 'nvarchar',
+            'float': 'float', 'real': 'float', 'decimal': 'float', 'numeric': 'float',
+            'datetime': 'datetime', 'nvarchar': 'nvarchar',
             'varchar': 'nvarchar', 'nchar': 'nvarchar', 'char': 'nvarchar', 'text': 'nvarchar'}
 # SQLite's own date-time text, as GETDATE() below returns it.
 DATETIME_TEXT = re.compile(r'\d{4}-\d\d-\d\d \d\d:\d\d:\d\d(\.\d+)?')

@@ -373,7 +373,7 @@ namespace IXVEVO.DeviceAutomation.Phoenix
 
             // Buttons are fetched again on every poll, so each check costs one service call.
             var result = Wait.ForTrue(() =>
-                StringMatcher.HasMatch(buttonName, this.GetVirtualButtons().Select(m => m.Name), StringMatch.Exact, ignoreCase: true),
+                StringMatcher.HasMatch(buttonName, this.GetVirtualButtons().Select(m => m.Name), StringMatch.Exact, ignoreCase: false),
                 waitTime);
 
             return result;
@@ -384,7 +384,7 @@ namespace IXVEVO.DeviceAutomation.Phoenix
             Logger.Debug("Waiting for virtual button like '" + buttonName + "'.");
 
             var result = Wait.ForTrue(() =>
-                StringMatcher.HasMatch(buttonName, this.GetVirtualButtons().Select(m => m.Name), match, ignoreCase: true),
+                StringMatcher.HasMatch(buttonName, this.GetVirtualButtons().Select(m => m.Name), match, ignoreCase: false),
                 waitTime);
 
             return result;
@@ -395,7 +395,7 @@ namespace IXVEVO.DeviceAutomation.Phoenix
             Logger.Debug("Waiting for text '" + text + "'.");
 
             var result = Wait.ForTrue(() =>
-                StringMatcher.HasMatch(text, this.GetDisplayedStrings(), StringMatch.Exact, ignoreCase: true),
+                StringMatcher.HasMatch(text, this.GetDisplayedStrings(), StringMatch.Exact, ignoreCase: false),
                 waitTime);
 
             return result;
@@ -406,7 +406,7 @@ namespace IXVEVO.DeviceAutomation.Phoenix
             Logger.Debug("Waiting for text like '" + text + "'.");
 
             var result = Wait.ForTrue(() =>
-                StringMatcher.HasMatch(text, this.GetDisplayedStrings(), match, ignoreCase: true),
+                StringMatcher.HasMatch(text, this.GetDisplayedStrings(), match, ignoreCase: false),
                 waitTime);
 
             return result;
