@@ -18,6 +18,7 @@ import threading
 import zlib
 import xml.etree.ElementTree as ET
 from http.server import BaseHTTPRequestHandler
+from urllib.parse import parse_qs, urlsplit
 from xml.sax.saxutils import escape
 
 import common
@@ -58,7 +59,7 @@ def text_of(op, name):
 class Printer:
     def __init__(self, ip, variant):
         width, height, self.look_and_feel, self.device_id, self.model = VARIANTS[variant]
-        self.ip, self.variant = ip, variant
+        self.variant = variant
         self.image = blank_png(width, height)
         self.test_mode = 0
         self.log, self.lock = [], threading.Lock()
@@ -87,7 +88,7 @@ class Printer:
                 self.record(name, key=text_of(op, "keyCode"))
                 return ""
             if name == "GetTestConfiguration":
-                # Older and newer clients look for payload in different namespaces: both are sent.
+                # Mono's client reads payload in the common namespace, .NET Framework's in the operation's: both are sent.
                 item = "<Configuration>%s</Configuration>" % escape(self.test_configuration())
                 ns_common = ns.replace("/service/test/", "/common/")
                 return '<payload xmlns="%s">%s</payload><payload>%s</payload>' % (ns_common, item, item)
@@ -177,7 +178,6 @@ def touch_handler(printer):
             pass
 
         def do_GET(self):
-            from urllib.parse import urlsplit, parse_qs
             url = urlsplit(self.path)
             q = {k: int(v[0]) for k, v in parse_qs(url.query).items()}
             if url.path == "/test/touch/tap":

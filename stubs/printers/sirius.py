@@ -9,8 +9,8 @@ Per instance, on its own loopback address:
   /TestService/UI/ScreenInfo (widget action) and /ProductActions/PowerCycle, each recorded.
 - 161/udp SNMP v1 "public" (snmp.py + oids.py): device id ending .46 (UIv2) or .124 (UIv3);
   a SET is recorded.
-- 8099 HTTP: GET /log returns, as JSON, every press, key, widget action, reboot and SNMP SET so
-  far, e.g. [{"op": "PressScreen", "x": 10, "y": 20}, ...]; POST /log/clear empties it.
+- 8099 HTTP: GET /log returns, as JSON, every press, key, widget action, screen info read (the
+  viewer's wake), reboot and SNMP SET so far, e.g. [{"op": "PressScreen", "x": 10, "y": 20}, ...]; POST /log/clear empties it.
 """
 import base64
 import json
@@ -116,6 +116,7 @@ def rest_handler(printer):
             if key == ("GET", "/TestService/Config"):
                 return self.reply(200, f'<TestServiceConfig xmlns="{NS_TEST}"><State>enabled</State></TestServiceConfig>'.encode())
             if key in (("GET", "/TestService/UI/ScreenInfo"), ("GET", "/TestService/UI/ScreenInfo/V2")):
+                printer.record("ScreenInfo", version="V2" if key[1].endswith("/V2") else "V1")
                 return self.reply(200, printer.screen_info().encode())
             if key == ("GET", "/TestService/UI/ScreenCapture"):
                 return self.reply(200, printer.image, "image/png")

@@ -12,7 +12,7 @@ Friend Module Prueba
     ''' config.lic and Imagen\, and clears the program's saved settings.
     ''' </summary>
     Function NuevoDirectorio() As String
-        Dim d As String = Path.Combine(Path.GetTempPath(), "app-tests-" & Guid.NewGuid.ToString("N"))
+        Dim d As String = Path.Combine(Path.GetTempPath(), "app-tests", Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(d)
         Environment.CurrentDirectory = d
         Try

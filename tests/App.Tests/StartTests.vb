@@ -13,16 +13,16 @@ Public Class StartTests
     <Fact>
     Public Sub PrimeraVezSinConfiguracionAbreConectarBD()
         NuevoDirectorio()
-        Dim abierto As Boolean = False
-        ' Hiding ends its dialog; closing it would end the process, as its FormClosing does.
+        ' Every way out of its dialog runs its FormClosing, which ends the process; an exception
+        ' thrown from inside the dialog's loop leaves it without that.
         AlAbrirse(Of frmConectarBD)(Sub(f)
-                                        abierto = True
-                                        f.Hide()
+                                        f.Dispose()
+                                        Throw New OperationCanceledException(f.Name)
                                     End Sub)
 
-        LeerArchivoConfiguracionBD()
+        Dim abierto = Assert.Throws(Of OperationCanceledException)(Sub() LeerArchivoConfiguracionBD())
 
-        Assert.True(abierto)
+        Assert.Equal("frmConectarBD", abierto.Message)
     End Sub
 
     <Fact>

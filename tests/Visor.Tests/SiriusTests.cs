@@ -1,0 +1,192 @@
+using System;
+using System.Diagnostics;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Runtime.CompilerServices;
+using IXVEVO.DeviceAutomation;
+using IXVEVO.DeviceAutomation.Sirius;
+using IXVEVO.DeviceAutomation.Visor;
+using Newtonsoft.Json.Linq;
+using Xunit;
+
+namespace Visor.Tests
+{
+    /// <summary>
+    /// The Sirius sub-families through the viewer's path (DeviceFactory, then
+    /// RemoteControllerFactory) against stubs/printers/sirius.py, whose GET :8099/log shows what
+    /// reached each stand-in.
+    /// </summary>
+    public sealed class SiriusTests : IClassFixture<SiriusTests.StandIn>
+    {
+        private const string UIv2 = "127.0.0.21";
+        private const string UIv3 = "127.0.0.22";
+
+        [Theory]
+        [InlineData(UIv2, typeof(SiriusUIv2Device), typeof(RemoteControllerSiriusUIv2))]
+        [InlineData(UIv3, typeof(SiriusUIv3Device), typeof(RemoteControllerSiriusUIv3))]
+        public void DeviceFactory_TellsTheSubFamilyFromTheUIAttributes(string address, Type device, Type controller)
+        {
+            IDevice created = DeviceFactory.Create(address, "admin");
+
+            Assert.IsType(device, created);
+            Assert.IsType(controller, RemoteControllerFactory.Create(created));
+            ((IDisposable)created).Dispose();
+        }
+
+        [Fact]
+        public void DeviceFactory_NoRestService_FallsBackToTheSnmpDeviceId()
+        {
+            // An SNMP agent with a UIv3 id and nothing on port 443.
+            string script = "import sys, threading; sys.path.insert(0, sys.argv[1]); import snmp; "
+                + "snmp.start_snmp('127.0.0.23', {'1.3.6.1.2.1.1.2.0': snmp.Oid('1.3.6.1.4.1.11.2.3.9.1.2.124')}); "
+                + "print('ready', flush=True); threading.Event().wait()";
+            var start = new ProcessStartInfo("python3", $"-c \"{script}\" \"{Path.Combine(RepositoryRoot(), "stubs", "printers")}\"")
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true
+            };
+            using (Process agent = Process.Start(start))
+            {
+                try
+                {
+                    Assert.Equal("ready", agent.StandardOutput.ReadLine());
+                    Assert.IsType<SiriusUIv3Device>(DeviceFactory.Create("127.0.0.23", "admin"));
+                }
+                finally
+                {
+                    agent.Kill();
+                }
+            }
+        }
+
+        [Fact]
+        public void DeviceFactory_WrongPassword_ThrowsDeviceSecurityException()
+        {
+            Assert.Throws<DeviceSecurityException>(() => DeviceFactory.Create(UIv2, "wrong"));
+        }
+
+        [Fact]
+        public void GetScreenCapture_ReturnsThePanelImage()
+        {
+            using (Image image = Connect(UIv2).GetScreenCapture())
+            {
+                Assert.Equal(new[] { 480, 272 }, new[] { image.Width, image.Height });
+            }
+        }
+
+        [Fact]
+        public void GetDeviceProperties_ReadsTheDeviceOverSnmpV1()
+        {
+            var properties = Connect(UIv3).GetDeviceProperties();
+
+            Assert.Equal("Sirius UIv3 MFP", properties["Model Name"]);
+            Assert.Equal("SIR22", properties["Serial Number"]);
+        }
+
+        [Fact]
+        public void PressScreen_PostsTheCoordinate()
+        {
+            Connect(UIv2).PressScreen(new Coordinate(211, 73));
+
+            Assert.Contains(Log(UIv2), e => (string)e["op"] == "PressScreen" && (int)e["x"] == 211 && (int)e["y"] == 73);
+        }
+
+        [Fact]
+        public void Press_SendsTheSoftKeyPayload()
+        {
+            int before = Count(UIv3, "PressKey", "key", "cancel");
+
+            Connect(UIv3).Press(SpecialKey.Cancel);
+
+            Assert.Equal(before + 1, Count(UIv3, "PressKey", "key", "cancel"));
+        }
+
+        [Fact]
+        public void WakeDevice_ReadsTheScreenInfoVersionTheManifestNames()
+        {
+            // Only UIv3's manifest names ScreenInfoV2.
+            int before = Count(UIv3, "ScreenInfo", "version", "V2");
+
+            Connect(UIv3).WakeDevice();
+
+            Assert.Equal(before + 1, Count(UIv3, "ScreenInfo", "version", "V2"));
+        }
+
+        [Fact]
+        public void RebootDevice_PutsThePowerCycle()
+        {
+            int before = Log(UIv2).Count(e => (string)e["op"] == "Reboot");
+
+            Connect(UIv2).RebootDevice();
+
+            Assert.Equal(before + 1, Log(UIv2).Count(e => (string)e["op"] == "Reboot"));
+        }
+
+        private static RemoteController Connect(string address)
+        {
+            return RemoteControllerFactory.Create(DeviceFactory.Create(address, "admin"));
+        }
+
+        private static JArray Log(string address)
+        {
+            using (var client = new WebClient())
+            {
+                return JArray.Parse(client.DownloadString($"http://{address}:8099/log"));
+            }
+        }
+
+        private static int Count(string address, string op, string field, string value)
+        {
+            return Log(address).Count(e => (string)e["op"] == op && (string)e[field] == value);
+        }
+
+        private static string RepositoryRoot([CallerFilePath] string path = null)
+        {
+            return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(path), "..", ".."));
+        }
+
+        /// <summary>
+        /// Starts the Sirius stand-ins unless they already answer.
+        /// </summary>
+        public sealed class StandIn : IDisposable
+        {
+            private readonly Process _host;
+
+            public StandIn()
+            {
+                try
+                {
+                    Log(UIv2);
+                    return;
+                }
+                catch (WebException)
+                {
+                }
+
+                var start = new ProcessStartInfo("python3", $"\"{Path.Combine(RepositoryRoot(), "stubs", "printers", "host.py")}\" sirius")
+                {
+                    UseShellExecute = false,
+                    RedirectStandardOutput = true
+                };
+                _host = Process.Start(start);
+                string line;
+                while ((line = _host.StandardOutput.ReadLine()) != null && line != "ready")
+                {
+                }
+                Assert.Equal("ready", line);
+            }
+
+            public void Dispose()
+            {
+                if (_host == null)
+                    return;
+                if (!_host.HasExited)
+                    _host.Kill();
+                _host.WaitForExit();
+                _host.Dispose();
+            }
+        }
+    }
+}
