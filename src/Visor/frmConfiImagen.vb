@@ -26,7 +26,7 @@ Public Class frmConfiImagen
 
         ' The path follows the working directory, and sin-imagen.jpg must exist there or FromFile
         ' throws.
-        carpeta = Environment.CurrentDirectory & "\Imagen\"
+        carpeta = IO.Path.Combine(Environment.CurrentDirectory, "Imagen") & IO.Path.DirectorySeparatorChar
         imagenProd = Image.FromFile(carpeta & "sin-imagen.jpg")
 
         Dim dt As DataTable
@@ -107,7 +107,7 @@ Public Class frmConfiImagen
     End Sub
     Private Sub DataGridView1_CellClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellClick
         Dim carpeta As String
-        carpeta = Environment.CurrentDirectory & "\Imagen\"
+        carpeta = IO.Path.Combine(Environment.CurrentDirectory, "Imagen") & IO.Path.DirectorySeparatorChar
         ' A negative RowIndex is a header click.
         If e.RowIndex >= 0 AndAlso DataGridView1.Columns(e.ColumnIndex).Name = "Boton" Then
             Dim fileLocation As String

@@ -226,9 +226,9 @@ Partial Class frmVisordePrecios
         'lblPrecioUD
         '
         Me.lblPrecioUD.Font = New System.Drawing.Font("Tahoma", 12!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.lblPrecioUD.Location = New System.Drawing.Point(220, 255)
+        Me.lblPrecioUD.Location = New System.Drawing.Point(420, 255)
         Me.lblPrecioUD.Name = "lblPrecioUD"
-        Me.lblPrecioUD.Size = New System.Drawing.Size(190, 28)
+        Me.lblPrecioUD.Size = New System.Drawing.Size(160, 28)
         Me.lblPrecioUD.TabIndex = 15
         Me.lblPrecioUD.Text = ""
         Me.lblPrecioUD.TextAlign = System.Drawing.ContentAlignment.MiddleRight
@@ -272,9 +272,9 @@ Partial Class frmVisordePrecios
         'lblDivisas
         '
         Me.lblDivisas.Font = New System.Drawing.Font("Tahoma", 12!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.lblDivisas.Location = New System.Drawing.Point(220, 325)
+        Me.lblDivisas.Location = New System.Drawing.Point(420, 325)
         Me.lblDivisas.Name = "lblDivisas"
-        Me.lblDivisas.Size = New System.Drawing.Size(190, 28)
+        Me.lblDivisas.Size = New System.Drawing.Size(160, 28)
         Me.lblDivisas.TabIndex = 19
         Me.lblDivisas.Text = ""
         Me.lblDivisas.TextAlign = System.Drawing.ContentAlignment.MiddleRight

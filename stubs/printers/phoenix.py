@@ -4,8 +4,9 @@ fixed port 8296 and SNMP v1 (Python 3 stdlib).
 SOAP 1.1, one POST per call; the operation is the body's wrapper element. Reply children take the
 request children's namespace (Mono's WCF client reads them in urn:wsdisp; empty requests get that).
 Each device keeps a blank 24-bit image of its panel's size (raw BGR rows, top first) and a virtual
-keyboard whose layouts switch as the real ones do. Touches, moves, button presses and typed
-characters are kept in a log: GET http://<ip>:8099/log gives it as JSON, POST .../log/clear empties it.
+keyboard with layouts the code switches (Nova: Shift and a footer button; MagicFrame: alpha1/123/@#$).
+Touches, moves, button presses and typed characters are kept in a log: GET http://<ip>:8099/log
+gives it as JSON, POST .../log/clear empties it.
 """
 import base64
 import json

@@ -3,14 +3,15 @@
 Per instance, on its own loopback address:
 - 443 HTTPS (self-signed cert, Basic challenge; user admin, password admin): the LEDM REST/XML
   resources the code calls - GET /UIConfig/UIAttributes (userInterfaceId UIV2 or UIV3),
-  /TestService/TestServiceManifest.xml (UIv3 lists ScreenInfoV2), /TestService/Config,
-  /TestService/UI/ScreenInfo[/V2], /TestService/UI/ScreenCapture (a blank PNG of the panel's size
+  /TestService/TestServiceManifest.xml (UIv3 lists ScreenInfoV2), GET/PUT /TestService/Config
+  (UIv2 starts with the test service disabled: /TestService/UI/* then answer 403 until it is
+  enabled), /TestService/UI/ScreenInfo[/V2], /TestService/UI/ScreenCapture (a blank PNG of the panel's size
   that the stand-in keeps); POST /TestService/UI/ScreenPress and /KeyPress, PUT
   /TestService/UI/ScreenInfo (widget action) and /ProductActions/PowerCycle, each recorded.
 - 161/udp SNMP v1 "public" (snmp.py + oids.py): device id ending .46 (UIv2) or .124 (UIv3);
   a SET is recorded.
 - 8099 HTTP: GET /log returns, as JSON, every press, key, widget action, screen info read (the
-  viewer's wake), reboot and SNMP SET so far, e.g. [{"op": "PressScreen", "x": 10, "y": 20}, ...]; POST /log/clear empties it.
+  viewer's wake), test service switch, reboot and SNMP SET so far, e.g. [{"op": "PressScreen", "x": 10, "y": 20}, ...]; POST /log/clear empties it.
 """
 import base64
 import json
@@ -58,6 +59,7 @@ class Printer:
         width, height, self.device_id, self.model = VARIANTS[variant]
         self.variant = variant
         self.image = blank_png(width, height)
+        self.test_service = variant != "UIV2"
         self.log = []
         self.lock = threading.Lock()
 
@@ -114,7 +116,10 @@ def rest_handler(printer):
             if key == ("GET", "/TestService/TestServiceManifest.xml"):
                 return self.reply(200, printer.manifest().encode())
             if key == ("GET", "/TestService/Config"):
-                return self.reply(200, f'<TestServiceConfig xmlns="{NS_TEST}"><State>enabled</State></TestServiceConfig>'.encode())
+                state = "enabled" if printer.test_service else "disabled"
+                return self.reply(200, f'<TestServiceConfig xmlns="{NS_TEST}"><State>{state}</State></TestServiceConfig>'.encode())
+            if key[1].startswith("/TestService/UI/") and not printer.test_service:
+                return self.reply(403)
             if key in (("GET", "/TestService/UI/ScreenInfo"), ("GET", "/TestService/UI/ScreenInfo/V2")):
                 printer.record("ScreenInfo", version="V2" if key[1].endswith("/V2") else "V1")
                 return self.reply(200, printer.screen_info().encode())
@@ -127,6 +132,10 @@ def rest_handler(printer):
                 xml = ET.fromstring(body) if body else None
             except ET.ParseError:
                 return self.reply(400)
+            if key == ("PUT", "/TestService/Config") and xml is not None:
+                printer.test_service = child_text(xml, "State") == "enabled"
+                printer.record("TestServiceConfig", state=child_text(xml, "State"))
+                return self.reply(200)
             if key == ("POST", "/TestService/UI/ScreenPress") and xml is not None:
                 printer.record("PressScreen", x=int(child_text(xml, "X-Coordinate")), y=int(child_text(xml, "Y-Coordinate")))
                 return self.reply(200)

@@ -115,6 +115,15 @@ namespace Visor.Tests
         }
 
         [Fact]
+        public void TestServiceOff_TheFirstRefusedCallSwitchesItOn()
+        {
+            // UIv2's stand-in starts with its test service disabled.
+            Connect(UIv2).WakeDevice();
+
+            Assert.Contains(Log(UIv2), e => (string)e["op"] == "TestServiceConfig" && (string)e["state"] == "enabled");
+        }
+
+        [Fact]
         public void RebootDevice_PutsThePowerCycle()
         {
             int before = Log(UIv2).Count(e => (string)e["op"] == "Reboot");
