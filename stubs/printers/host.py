@@ -4,6 +4,7 @@ Each family module (jedi, sirius, oz, phoenix, dune) defines INSTANCES = [(ip, v
 and start(ip, variant), which starts that device's servers in daemon threads and returns.
     python3 stubs/printers/host.py              # every family
     python3 stubs/printers/host.py jedi oz      # only the families named
+    python3 stubs/printers/host.py jedi:Omni=127.0.0.61   # one device on the address given
 Runs as root (ports 161/udp, 80, 443). A family module that is missing is reported and skipped.
 Prints "ready" once every instance is started, then waits until killed.
 """
@@ -18,13 +19,16 @@ FAMILIES = ["jedi", "sirius", "oz", "phoenix", "dune"]
 def main(names):
     here = os.path.dirname(os.path.abspath(__file__))
     sys.path.insert(0, here)
-    for name in names or FAMILIES:
+    for arg in names or FAMILIES:
+        # "family" starts its devices on their own addresses; "family:variant=ip" one device at ip.
+        name, _, device = arg.partition(":")
         # Checked by file, since an installed package may share a family's name.
         if not os.path.exists(os.path.join(here, name + ".py")):
             print(f"{name}: no stand-in yet, skipped", flush=True)
             continue
         module = importlib.import_module(name)
-        for ip, variant in module.INSTANCES:
+        variant, _, ip = device.partition("=")
+        for ip, variant in [(ip, variant)] if device else module.INSTANCES:
             module.start(ip, variant)
             print(f"{name}: {variant} on {ip}", flush=True)
     print("ready", flush=True)
