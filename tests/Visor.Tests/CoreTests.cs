@@ -60,6 +60,25 @@ namespace Visor.Tests
         }
 
         [Fact]
+        public void StringMatcher_MatchTypesCaseAndWhiteSpace()
+        {
+            Assert.True(StringMatcher.IsMatch("Tray 1", "Tray1 Letter", StringMatch.StartsWith, false, true));
+            Assert.False(StringMatcher.IsMatch("tray", "Tray1", StringMatch.StartsWith, false));
+            Assert.True(StringMatcher.IsMatch("^Tr.y\\d$", "tray1", StringMatch.Regex, true));
+            Assert.False(StringMatcher.IsMatch(null, "Tray", StringMatch.Contains, true));
+            Assert.Equal("A4", StringMatcher.FindBestMatch("A4", new[] { "A4 Long", "A4", "Letter" }, StringMatch.Contains, false));
+            Assert.Null(StringMatcher.FindBestMatch("A3", new[] { "A4" }, StringMatch.Exact, true));
+        }
+
+        [Fact]
+        public void Coordinate_EqualByPosition_NegativesIncluded()
+        {
+            Assert.True(new Coordinate(-1, -1) == new Coordinate(-1, -1));
+            Assert.True(new Coordinate(-1, -1) != new Coordinate(0, 0));
+            Assert.Equal(new BoundingBox(new Coordinate(2, 3), new Size(4, 5)), new BoundingBox(new Coordinate(2, 3), new Size(4, 5)));
+        }
+
+        [Fact]
         public async Task HttpMessenger_SendsPayloadWithBasicCredential_AndLetsAnErrorStatusThrowWebException()
         {
             var port = FreePort();
