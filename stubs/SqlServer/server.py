@@ -36,7 +36,7 @@ DECLARED = {'smallint': 'smallint', 'int': 'int', 'integer': 'int', 'bigint': 'b
             'varchar': 'nvarchar', 'nchar': 'nvarchar', 'char': 'nvarchar', 'text': 'nvarchar'}
 # SQLite's own date-time text, as GETDATE() below returns it.
 DATETIME_TEXT = re.compile(r'\d{4}-\d\d-\d\d \d\d:\d\d:\d\d(\.\d+)?')
-DONE_MORE, DONE_ERROR, DONE_COUNT, DONE_ATTN = 0x01, 0x02, 0x10, 0x20
+DONE_ERROR, DONE_COUNT, DONE_ATTN = 0x02, 0x10, 0x20
 SERVER = socket.gethostname()
 
 
@@ -178,7 +178,6 @@ def rpc_value(p, pos):
 
 def rpc(db, lock, p):
     """sp_executesql: statement, declarations, then the named values."""
-    pos = 2
     name_len = struct.unpack_from('<H', p, 0)[0]
     if name_len == 0xFFFF:
         proc, pos = struct.unpack_from('<H', p, 2)[0], 4

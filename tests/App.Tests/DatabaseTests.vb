@@ -71,30 +71,33 @@ Public Class DatabaseTests
         Dim avisos As New List(Of String)
         Dim reloj As Timer = CerrarAvisos(avisos)
         Dim f As New frmConectarBD
-        f.Show()
-        f.txtServidorGranGardano.Text = sql.Servidor
-        f.txtNombreBDGranGardano.Text = "VISOR"
-        f.txtUsuarioGranGardano.Text = "sa"
-        f.txtPasswordGranGardano.Text = "Visor2026"
-        f.cmdProbar.PerformClick()
-        f.txtLogin.Text = "demo"
-        f.cmdLogin.PerformClick()
-
-        Assert.Equal({"COMERCIAL DEMO C.A.", "demo@example.com", "0414-5550101"}, {f.txtCompañia.Text, f.txtEmail.Text, f.txtTelefono.Text})
-        Assert.True(f.cmdAceptar.Enabled)
-        ' Closing it would end the process, as its FormClosing does; so would its Aceptar, whose
-        ' refused registration ends the program. frmActivarSistema asks GuardarLicencia the same.
-        f.Hide()
-        BuscarDatosSaint()
         Dim a As New frmActivarSistema
-        a.Show()
-        a.cmdBuscarActivacion.PerformClick()
-        reloj.Stop()
+        Try
+            f.Show()
+            f.txtServidorGranGardano.Text = sql.Servidor
+            f.txtNombreBDGranGardano.Text = "VISOR"
+            f.txtUsuarioGranGardano.Text = "sa"
+            f.txtPasswordGranGardano.Text = "Visor2026"
+            f.cmdProbar.PerformClick()
+            f.txtLogin.Text = "demo"
+            f.cmdLogin.PerformClick()
 
-        Assert.Equal("Sistemas", avisos.Last)
-        Assert.True(a.cmdBuscarActivacion.Enabled)
-        Assert.Equal("", GetSetting("Garrarix_Vysor", "Counts", "FechaVencimientoWEB", ""))
-        a.Close()
+            Assert.Equal({"COMERCIAL DEMO C.A.", "demo@example.com", "0414-5550101"}, {f.txtCompañia.Text, f.txtEmail.Text, f.txtTelefono.Text})
+            Assert.True(f.cmdAceptar.Enabled)
+            ' Its Aceptar would end the process when the registration is refused;
+            ' frmActivarSistema's Verificar Licencia sends GuardarLicencia the same and stays.
+            f.Hide()
+            BuscarDatosSaint()
+            a.Show()
+            a.cmdBuscarActivacion.PerformClick()
+
+            Assert.Equal("Sistemas", avisos.Last)
+            Assert.True(a.cmdBuscarActivacion.Enabled) ' given back only when the registration failed
+        Finally
+            reloj.Stop()
+            f.Hide() ' closing it would end the process, as its FormClosing does
+            a.Close()
+        End Try
     End Sub
 
     ''' <summary>

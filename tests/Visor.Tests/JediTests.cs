@@ -1,10 +1,7 @@
 using System;
-using System.Diagnostics;
 using System.Drawing;
-using System.IO;
 using System.Linq;
 using System.Net;
-using System.Runtime.CompilerServices;
 using IXVEVO.DeviceAutomation;
 using IXVEVO.DeviceAutomation.Jedi;
 using IXVEVO.DeviceAutomation.Visor;
@@ -17,8 +14,9 @@ namespace Visor.Tests
     /// The Jedi sub-families through the viewer's path (DeviceFactory, then
     /// RemoteControllerFactory) against stubs/printers/jedi.py, whose GET :8099/log shows what
     /// reached each stand-in.
+    /// Needs the stand-ins running: python3 stubs/printers/host.py jedi
     /// </summary>
-    public sealed class JediTests : IClassFixture<JediTests.StandIn>
+    public sealed class JediTests
     {
         private const string Omni = "127.0.0.11";
         private const string Windjammer = "127.0.0.12";
@@ -150,53 +148,6 @@ namespace Visor.Tests
         private static int Count(string address, string op, string key, JToken value)
         {
             return Log(address).Count(e => (string)e["op"] == op && JToken.DeepEquals(e[key], value));
-        }
-
-        /// <summary>
-        /// Starts the Jedi stand-ins (stubs/printers/host.py jedi) unless they already answer.
-        /// </summary>
-        public sealed class StandIn : IDisposable
-        {
-            private readonly Process _host;
-
-            public StandIn()
-            {
-                try
-                {
-                    Log(Omni);
-                    return;
-                }
-                catch (WebException)
-                {
-                }
-
-                var start = new ProcessStartInfo("python3", $"\"{Path.Combine(RepositoryRoot(), "stubs", "printers", "host.py")}\" jedi")
-                {
-                    UseShellExecute = false,
-                    RedirectStandardOutput = true
-                };
-                _host = Process.Start(start);
-                string line;
-                while ((line = _host.StandardOutput.ReadLine()) != null && line != "ready")
-                {
-                }
-                Assert.Equal("ready", line);
-            }
-
-            public void Dispose()
-            {
-                if (_host == null)
-                    return;
-                if (!_host.HasExited)
-                    _host.Kill();
-                _host.WaitForExit();
-                _host.Dispose();
-            }
-
-            private static string RepositoryRoot([CallerFilePath] string path = null)
-            {
-                return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(path), "..", ".."));
-            }
         }
     }
 }

@@ -1,10 +1,7 @@
 using System;
-using System.Diagnostics;
 using System.Drawing;
-using System.IO;
 using System.Linq;
 using System.Net;
-using System.Runtime.CompilerServices;
 using IXVEVO.DeviceAutomation;
 using IXVEVO.DeviceAutomation.Oz;
 using IXVEVO.DeviceAutomation.Visor;
@@ -16,8 +13,9 @@ namespace Visor.Tests
     /// <summary>
     /// The Oz sub-families through the viewer's path (DeviceFactory, then RemoteControllerFactory)
     /// against stubs/printers/oz.py, whose GET :8099/log shows what reached each stand-in.
+    /// Needs the stand-ins running: python3 stubs/printers/host.py oz
     /// </summary>
-    public sealed class OzTests : IClassFixture<OzTests.StandIn>
+    public sealed class OzTests
     {
         private const string Windjammer = "127.0.0.31";
         private const string FourLine = "127.0.0.32";
@@ -130,53 +128,6 @@ namespace Visor.Tests
         private static int Count(string address, string op, string field = null, string value = null)
         {
             return Log(address).Count(e => (string)e["op"] == op && (field == null || (string)e[field] == value));
-        }
-
-        /// <summary>
-        /// Starts the Oz stand-ins unless they already answer.
-        /// </summary>
-        public sealed class StandIn : IDisposable
-        {
-            private readonly Process _host;
-
-            public StandIn()
-            {
-                try
-                {
-                    Log(Windjammer);
-                    return;
-                }
-                catch (WebException)
-                {
-                }
-
-                var start = new ProcessStartInfo("python3", $"\"{Path.Combine(RepositoryRoot(), "stubs", "printers", "host.py")}\" oz")
-                {
-                    UseShellExecute = false,
-                    RedirectStandardOutput = true
-                };
-                _host = Process.Start(start);
-                string line;
-                while ((line = _host.StandardOutput.ReadLine()) != null && line != "ready")
-                {
-                }
-                Assert.Equal("ready", line);
-            }
-
-            public void Dispose()
-            {
-                if (_host == null)
-                    return;
-                if (!_host.HasExited)
-                    _host.Kill();
-                _host.WaitForExit();
-                _host.Dispose();
-            }
-
-            private static string RepositoryRoot([CallerFilePath] string path = null)
-            {
-                return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(path), "..", ".."));
-            }
         }
     }
 }

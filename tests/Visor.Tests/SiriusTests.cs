@@ -17,8 +17,9 @@ namespace Visor.Tests
     /// The Sirius sub-families through the viewer's path (DeviceFactory, then
     /// RemoteControllerFactory) against stubs/printers/sirius.py, whose GET :8099/log shows what
     /// reached each stand-in.
+    /// Needs the stand-ins running: python3 stubs/printers/host.py sirius
     /// </summary>
-    public sealed class SiriusTests : IClassFixture<SiriusTests.StandIn>
+    public sealed class SiriusTests
     {
         private const string UIv2 = "127.0.0.21";
         private const string UIv3 = "127.0.0.22";
@@ -154,48 +155,6 @@ namespace Visor.Tests
         private static string RepositoryRoot([CallerFilePath] string path = null)
         {
             return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(path), "..", ".."));
-        }
-
-        /// <summary>
-        /// Starts the Sirius stand-ins unless they already answer.
-        /// </summary>
-        public sealed class StandIn : IDisposable
-        {
-            private readonly Process _host;
-
-            public StandIn()
-            {
-                try
-                {
-                    Log(UIv2);
-                    return;
-                }
-                catch (WebException)
-                {
-                }
-
-                var start = new ProcessStartInfo("python3", $"\"{Path.Combine(RepositoryRoot(), "stubs", "printers", "host.py")}\" sirius")
-                {
-                    UseShellExecute = false,
-                    RedirectStandardOutput = true
-                };
-                _host = Process.Start(start);
-                string line;
-                while ((line = _host.StandardOutput.ReadLine()) != null && line != "ready")
-                {
-                }
-                Assert.Equal("ready", line);
-            }
-
-            public void Dispose()
-            {
-                if (_host == null)
-                    return;
-                if (!_host.HasExited)
-                    _host.Kill();
-                _host.WaitForExit();
-                _host.Dispose();
-            }
         }
     }
 }
