@@ -21,6 +21,8 @@ Public Class StartTests
                                     End Sub)
 
         Dim abierto = Assert.Throws(Of OperationCanceledException)(Sub() LeerArchivoConfiguracionBD())
+        ' Lets the broken modal loop unwind, or the next message box of the run returns unshown.
+        Application.DoEvents()
 
         Assert.Equal("frmConectarBD", abierto.Message)
     End Sub
