@@ -93,11 +93,6 @@ namespace IXVEVO.DeviceAutomation
                 return new SiriusDeviceFactory().Create(parameters);
             }
 
-            if (Answers(address, DuneDevice.DefaultQMLServerPort))
-            {
-                return new DuneDeviceFactory().Create(parameters);
-            }
-
             throw new UnknownDeviceTypeException($"Device at {address.StringAddress} ({deviceId}) is of no known type.");
         }
 
@@ -113,21 +108,6 @@ namespace IXVEVO.DeviceAutomation
             catch (DeviceCommunicationException)
             {
                 return null;
-            }
-        }
-
-        private static bool Answers(DeviceNetworkAddress address, int port)
-        {
-            using (var client = new TcpClient())
-            {
-                try
-                {
-                    return client.ConnectAsync(address.StringAddress, port).Wait(TimeSpan.FromSeconds(5));
-                }
-                catch (AggregateException)
-                {
-                    return false;
-                }
             }
         }
     }
