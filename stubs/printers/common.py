@@ -2,14 +2,18 @@
 
 tls_context(): server TLS context with a self-signed certificate, made once with the openssl CLI
 in a temporary folder. serve_http(ip, port, handler_cls, tls=False): a ThreadingHTTPServer on
-ip:port served from a daemon thread; returns the server.
+ip:port served from a daemon thread; returns the server. blank_png(width, height): a white PNG of
+a panel's size. log_handler(printer): GET /log shows printer.log as JSON, POST /log/clear empties it.
 """
+import json
 import os
 import ssl
+import struct
 import subprocess
 import tempfile
 import threading
-from http.server import ThreadingHTTPServer
+import zlib
+from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 
 _cert = None
 
@@ -36,3 +40,41 @@ def serve_http(ip, port, handler_cls, tls=False):
         server.socket = tls_context().wrap_socket(server.socket, server_side=True, do_handshake_on_connect=False)
     threading.Thread(target=server.serve_forever, daemon=True).start()
     return server
+
+
+def blank_png(width, height):
+    """A white 24-bit PNG of the panel's size."""
+    def chunk(kind, data):
+        return struct.pack(">I", len(data)) + kind + data + struct.pack(">I", zlib.crc32(kind + data))
+    raw = (b"\x00" + b"\xff" * (3 * width)) * height
+    return (b"\x89PNG\r\n\x1a\n" + chunk(b"IHDR", struct.pack(">IIBBBBB", width, height, 8, 2, 0, 0, 0))
+            + chunk(b"IDAT", zlib.compress(raw)) + chunk(b"IEND", b""))
+
+
+def log_handler(printer):
+    """GET /log: what reached the stand-in (printer.log, as JSON); POST /log/clear empties it."""
+    class Handler(BaseHTTPRequestHandler):
+        def log_message(self, *args):
+            pass
+
+        def send(self, body):
+            self.send_response(200)
+            self.send_header("Content-Type", "application/json")
+            self.send_header("Content-Length", str(len(body)))
+            self.end_headers()
+            self.wfile.write(body)
+
+        def do_GET(self):
+            if self.path != "/log":
+                return self.send_error(404)
+            with printer.lock:
+                self.send(json.dumps(printer.log).encode())
+
+        def do_POST(self):
+            if self.path != "/log/clear":
+                return self.send_error(404)
+            with printer.lock:
+                printer.log.clear()
+            self.send(b"[]")
+
+    return Handler

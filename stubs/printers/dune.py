@@ -13,9 +13,7 @@ log: GET http://<ip>:8099/log gives it as JSON, POST .../log/clear empties it.
 import base64
 import json
 import re
-import struct
 import threading
-import zlib
 from http.server import BaseHTTPRequestHandler
 
 import common
@@ -42,14 +40,6 @@ APPS = {"mainApp": (9103, ["SystemScheduler"]),
         "mainUiApp": (9113, ["ControlPanel", "ApplicationEngine", "KeyHandler"])}
 
 
-def blank_png(width, height):
-    def chunk(kind, data):
-        return struct.pack(">I", len(data)) + kind + data + struct.pack(">I", zlib.crc32(kind + data))
-    rows = b"".join(b"\x00" + b"\xff" * (width * 3) for _ in range(height))
-    return (b"\x89PNG\r\n\x1a\n" + chunk(b"IHDR", struct.pack(">IIBBBBB", width, height, 8, 2, 0, 0, 0))
-            + chunk(b"IDAT", zlib.compress(rows)) + chunk(b"IEND", b""))
-
-
 def public_api():
     spec = {"tgt_rev": "stand-in_x86_64", "appPortDict": {app: port for app, (port, _) in APPS.items()},
             "udwDict": {comp: {"commands": {cmd: {"returnType": "std::string", "args": [[t, "a%d" % i] for i, t in enumerate(args)]}
@@ -68,7 +58,7 @@ def words(text):
 class Device:
     def __init__(self, ip, variant):
         self.ip, self.spec = ip, VARIANTS[variant]
-        self.screenshot = blank_png(*self.spec["size"])
+        self.screenshot = common.blank_png(*self.spec["size"])
         self.properties = {}
         self.log = []
         self.lock = threading.Lock()

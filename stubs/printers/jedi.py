@@ -12,10 +12,7 @@ Per instance, on its own loopback address:
 GetScreenCapture returns a blank PNG of the panel's size that the stand-in keeps.
 """
 import base64
-import json
-import struct
 import threading
-import zlib
 import xml.etree.ElementTree as ET
 from http.server import BaseHTTPRequestHandler
 from urllib.parse import parse_qs, urlsplit
@@ -37,14 +34,6 @@ VARIANTS = {
 }
 
 
-def blank_png(width, height):
-    def chunk(kind, data):
-        return struct.pack(">I", len(data)) + kind + data + struct.pack(">I", zlib.crc32(kind + data))
-    raw = (b"\x00" + b"\xff" * (3 * width)) * height
-    return (b"\x89PNG\r\n\x1a\n" + chunk(b"IHDR", struct.pack(">IIBBBBB", width, height, 8, 2, 0, 0, 0))
-            + chunk(b"IDAT", zlib.compress(raw)) + chunk(b"IEND", b""))
-
-
 def local(tag):
     return tag.rsplit("}", 1)[-1]
 
@@ -60,7 +49,7 @@ class Printer:
     def __init__(self, ip, variant):
         width, height, self.look_and_feel, self.device_id, self.model = VARIANTS[variant]
         self.variant = variant
-        self.image = blank_png(width, height)
+        self.image = common.blank_png(width, height)
         self.test_mode = 0
         self.log, self.lock = [], threading.Lock()
 
@@ -194,32 +183,12 @@ def touch_handler(printer):
     return Handler
 
 
-def log_handler(printer):
-    class Handler(BaseHTTPRequestHandler):
-        def log_message(self, *args):
-            pass
-
-        def do_GET(self):
-            if self.path != "/log":
-                self.send_error(404)
-                return
-            with printer.lock:
-                body = json.dumps(printer.log).encode()
-            self.send_response(200)
-            self.send_header("Content-Type", "application/json")
-            self.send_header("Content-Length", str(len(body)))
-            self.end_headers()
-            self.wfile.write(body)
-
-    return Handler
-
-
 def start(ip, variant):
     printer = Printer(ip, variant)
     common.serve_http(ip, 7627, soap_handler(printer), tls=True)
     if variant == "Omni":
         common.serve_http(ip, 9222, touch_handler(printer))
-    common.serve_http(ip, 8099, log_handler(printer))
+    common.serve_http(ip, 8099, common.log_handler(printer))
     table = oids.device_table(printer.device_id, printer.model, "J%s01" % variant[0], "JEDI-%s" % ip.rsplit(".", 1)[1],
                               "2.7.%s" % ip.rsplit(".", 1)[1], "20240101")
     snmp.start_snmp(ip, table, on_set=lambda oid, value: printer.record("SnmpSet", oid=oid, value=value if isinstance(value, (int, str)) else value.decode()))

@@ -21,7 +21,6 @@ import zlib
 import common
 import oids
 import snmp
-from sirius import blank_png, log_handler
 
 INSTANCES = [("127.0.0.31", "Windjammer"), ("127.0.0.32", "FourLine")]
 
@@ -64,7 +63,7 @@ class Printer:
     def __init__(self, variant):
         width, height, self.device_id, self.model = VARIANTS[variant]
         self.variant = variant
-        self.image = blank_png(width, height)
+        self.image = common.blank_png(width, height)
         self.shifted = False
         self.log = []
         self.lock = threading.Lock()
@@ -122,5 +121,5 @@ class Printer:
 def start(ip, variant):
     printer = Printer(variant)
     snmp.start_snmp(ip, printer.table, printer.on_set)
-    common.serve_http(ip, 8099, log_handler(printer))
+    common.serve_http(ip, 8099, common.log_handler(printer))
     return printer

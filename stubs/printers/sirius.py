@@ -14,10 +14,7 @@ Per instance, on its own loopback address:
   viewer's wake), test service switch, reboot and SNMP SET so far, e.g. [{"op": "PressScreen", "x": 10, "y": 20}, ...]; POST /log/clear empties it.
 """
 import base64
-import json
-import struct
 import threading
-import zlib
 import xml.etree.ElementTree as ET
 from http.server import BaseHTTPRequestHandler
 
@@ -39,14 +36,6 @@ VARIANTS = {
 }
 
 
-def blank_png(width, height):
-    def chunk(kind, data):
-        return struct.pack(">I", len(data)) + kind + data + struct.pack(">I", zlib.crc32(kind + data))
-    raw = (b"\x00" + b"\xff" * (3 * width)) * height
-    return (b"\x89PNG\r\n\x1a\n" + chunk(b"IHDR", struct.pack(">IIBBBBB", width, height, 8, 2, 0, 0, 0))
-            + chunk(b"IDAT", zlib.compress(raw)) + chunk(b"IEND", b""))
-
-
 def child_text(element, name):
     for child in element.iter():
         if child.tag.rsplit("}", 1)[-1] == name:
@@ -58,7 +47,7 @@ class Printer:
     def __init__(self, variant):
         width, height, self.device_id, self.model = VARIANTS[variant]
         self.variant = variant
-        self.image = blank_png(width, height)
+        self.image = common.blank_png(width, height)
         self.test_service = variant != "UIV2"
         self.log = []
         self.lock = threading.Lock()
@@ -152,39 +141,11 @@ def rest_handler(printer):
     return Handler
 
 
-def log_handler(printer):
-    class Handler(BaseHTTPRequestHandler):
-        def log_message(self, *args):
-            pass
-
-        def send(self, body):
-            self.send_response(200)
-            self.send_header("Content-Type", "application/json")
-            self.send_header("Content-Length", str(len(body)))
-            self.end_headers()
-            self.wfile.write(body)
-
-        def do_GET(self):
-            if self.path != "/log":
-                return self.send_error(404)
-            with printer.lock:
-                self.send(json.dumps(printer.log).encode())
-
-        def do_POST(self):
-            if self.path != "/log/clear":
-                return self.send_error(404)
-            with printer.lock:
-                printer.log.clear()
-            self.send(b"[]")
-
-    return Handler
-
-
 def start(ip, variant):
     printer = Printer(variant)
     table = oids.device_table(printer.device_id, printer.model, variant + "-1", "SIR" + ip.rsplit(".", 1)[1],
                               "20240101", "2024.01.01")
     snmp.start_snmp(ip, table, lambda oid, value: printer.record("SnmpSet", oid=oid, value=str(value)))
     common.serve_http(ip, 443, rest_handler(printer), tls=True)
-    common.serve_http(ip, 8099, log_handler(printer))
+    common.serve_http(ip, 8099, common.log_handler(printer))
     return printer
