@@ -1,10 +1,8 @@
 using System;
-using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Sockets;
-using System.Runtime.CompilerServices;
 using System.Text;
 using System.Threading.Tasks;
 using System.Xml.Linq;
@@ -120,32 +118,14 @@ namespace Visor.Tests
         public void DeviceSnmp_ReadsTheDeviceTableOfTheStandIns()
         {
             const string address = "127.0.0.7";
-            var script = "import sys, time, oids, snmp; "
-                         + "snmp.start_snmp(sys.argv[1], oids.device_table('.1.3.6.1.4.1.11.2.3.9.1.2.84', 'Model', 'X1', 'SN1', 'R1', '20240101')); "
-                         + "print('ready', flush=True); time.sleep(60)";
-            var start = new ProcessStartInfo("python3", $"-c \"{script}\" {address}")
+            using (StandIn.SnmpAgent(address, "oids.device_table('.1.3.6.1.4.1.11.2.3.9.1.2.84', 'Model', 'X1', 'SN1', 'R1', '20240101')"))
             {
-                UseShellExecute = false,
-                RedirectStandardOutput = true,
-                WorkingDirectory = Path.Combine(RepositoryRoot(), "stubs", "printers")
-            };
-            using (var agent = Process.Start(start))
-            {
-                try
-                {
-                    Assert.Equal("ready", agent.StandardOutput.ReadLine());
-                    var snmp = new Snmp(address, true);
+                var snmp = new Snmp(address, true);
 
-                    Assert.Equal(".1.3.6.1.4.1.11.2.3.9.1.2.84", DeviceSnmp.GetDeviceId(snmp));
-                    Assert.Equal("X1", DeviceSnmp.GetModelNumber(snmp));
-                    Assert.Equal(DeviceStatus.Running, DeviceSnmp.GetDeviceStatus(snmp));
-                    Assert.Equal(PowerState.Awake, DeviceSnmp.GetPowerState(snmp));
-                }
-                finally
-                {
-                    agent.Kill();
-                    agent.WaitForExit();
-                }
+                Assert.Equal(".1.3.6.1.4.1.11.2.3.9.1.2.84", DeviceSnmp.GetDeviceId(snmp));
+                Assert.Equal("X1", DeviceSnmp.GetModelNumber(snmp));
+                Assert.Equal(DeviceStatus.Running, DeviceSnmp.GetDeviceStatus(snmp));
+                Assert.Equal(PowerState.Awake, DeviceSnmp.GetPowerState(snmp));
             }
         }
 
@@ -164,11 +144,6 @@ namespace Visor.Tests
             var port = ((IPEndPoint)probe.LocalEndpoint).Port;
             probe.Stop();
             return port;
-        }
-
-        private static string RepositoryRoot([CallerFilePath] string path = null)
-        {
-            return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(path), "..", ".."));
         }
     }
 }

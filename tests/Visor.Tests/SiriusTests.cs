@@ -1,10 +1,7 @@
 using System;
-using System.Diagnostics;
 using System.Drawing;
-using System.IO;
 using System.Linq;
 using System.Net;
-using System.Runtime.CompilerServices;
 using IXVEVO.DeviceAutomation;
 using IXVEVO.DeviceAutomation.Sirius;
 using IXVEVO.DeviceAutomation.Visor;
@@ -40,25 +37,9 @@ namespace Visor.Tests
         public void DeviceFactory_NoRestService_FallsBackToTheSnmpDeviceId()
         {
             // An SNMP agent with a UIv3 id and nothing on port 443.
-            string script = "import sys, threading; sys.path.insert(0, sys.argv[1]); import snmp; "
-                + "snmp.start_snmp('127.0.0.23', {'1.3.6.1.2.1.1.2.0': snmp.Oid('1.3.6.1.4.1.11.2.3.9.1.2.124')}); "
-                + "print('ready', flush=True); threading.Event().wait()";
-            var start = new ProcessStartInfo("python3", $"-c \"{script}\" \"{Path.Combine(RepositoryRoot(), "stubs", "printers")}\"")
+            using (StandIn.SnmpAgent("127.0.0.23", "{'1.3.6.1.2.1.1.2.0': snmp.Oid('1.3.6.1.4.1.11.2.3.9.1.2.124')}"))
             {
-                UseShellExecute = false,
-                RedirectStandardOutput = true
-            };
-            using (Process agent = Process.Start(start))
-            {
-                try
-                {
-                    Assert.Equal("ready", agent.StandardOutput.ReadLine());
-                    Assert.IsType<SiriusUIv3Device>(DeviceFactory.Create("127.0.0.23", "admin"));
-                }
-                finally
-                {
-                    agent.Kill();
-                }
+                Assert.IsType<SiriusUIv3Device>(DeviceFactory.Create("127.0.0.23", "admin"));
             }
         }
 
@@ -150,11 +131,6 @@ namespace Visor.Tests
         private static int Count(string address, string op, string field, string value)
         {
             return Log(address).Count(e => (string)e["op"] == op && (string)e[field] == value);
-        }
-
-        private static string RepositoryRoot([CallerFilePath] string path = null)
-        {
-            return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(path), "..", ".."));
         }
     }
 }

@@ -2,7 +2,6 @@ using System;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
-using System.Runtime.CompilerServices;
 using System.Text;
 using IXVEVO.DeviceAutomation;
 using Xunit;
@@ -23,24 +22,10 @@ namespace Visor.Tests
         // Oz control panel branch: display contents at E.65.1, their counter at E.64.
         private const string E = "1.3.6.1.4.1.11.2.3.9.4.2.1.1.2";
 
-        private readonly Process _agent;
-
-        public SnmpTests()
-        {
-            var start = new ProcessStartInfo("python3", $"\"{Path.Combine(RepositoryRoot(), "stubs", "printers", "snmp.py")}\" {Address}")
-            {
-                UseShellExecute = false,
-                RedirectStandardOutput = true
-            };
-            _agent = Process.Start(start);
-            Assert.Equal("ready", _agent.StandardOutput.ReadLine());
-        }
+        private readonly StandIn _agent = new StandIn("snmp.py " + Address);
 
         public void Dispose()
         {
-            if (!_agent.HasExited)
-                _agent.Kill();
-            _agent.WaitForExit();
             _agent.Dispose();
         }
 
@@ -102,11 +87,6 @@ namespace Visor.Tests
 
             Assert.Throws<DeviceCommunicationException>(() => snmp.Get<int>("1.3.6.1.2.1.1.1.0"));
             Assert.True(watch.ElapsedMilliseconds >= 600, watch.ElapsedMilliseconds.ToString());
-        }
-
-        private static string RepositoryRoot([CallerFilePath] string path = null)
-        {
-            return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(path), "..", ".."));
         }
     }
 }

@@ -1,8 +1,6 @@
 using System;
 using System.Diagnostics;
-using System.IO;
 using System.Linq;
-using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 using IXVEVO.DeviceAutomation;
 using IXVEVO.DeviceAutomation.Dune;
@@ -53,25 +51,9 @@ namespace Visor.Tests
         public void DeviceFactory_DeviceOfNoFamily_ThrowsUnknownDeviceTypeException()
         {
             // An SNMP agent with an id no family claims, and no other service.
-            string script = "import sys, threading; sys.path.insert(0, sys.argv[1]); import snmp; "
-                + "snmp.start_snmp('127.0.0.98', {'1.3.6.1.2.1.1.2.0': snmp.Oid('1.3.6.1.4.1.11.2.3.9.1.2.999')}); "
-                + "print('ready', flush=True); threading.Event().wait()";
-            var start = new ProcessStartInfo("python3", $"-c \"{script}\" \"{Path.Combine(RepositoryRoot(), "stubs", "printers")}\"")
+            using (StandIn.SnmpAgent("127.0.0.98", "{'1.3.6.1.2.1.1.2.0': snmp.Oid('1.3.6.1.4.1.11.2.3.9.1.2.999')}"))
             {
-                UseShellExecute = false,
-                RedirectStandardOutput = true
-            };
-            using (Process agent = Process.Start(start))
-            {
-                try
-                {
-                    Assert.Equal("ready", agent.StandardOutput.ReadLine());
-                    Assert.Throws<UnknownDeviceTypeException>(() => DeviceFactory.Create("127.0.0.98", "admin"));
-                }
-                finally
-                {
-                    agent.Kill();
-                }
+                Assert.Throws<UnknownDeviceTypeException>(() => DeviceFactory.Create("127.0.0.98", "admin"));
             }
         }
 
@@ -113,11 +95,6 @@ namespace Visor.Tests
                 Assert.Equal(ConnectionState.Disconnected.ToString(), status.Items[0].Text);
                 Assert.Equal(StatusIcon.Error, status.Items[1].Tag);
             }
-        }
-
-        private static string RepositoryRoot([CallerFilePath] string path = null)
-        {
-            return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(path), "..", ".."));
         }
     }
 }
