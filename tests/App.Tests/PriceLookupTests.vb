@@ -18,12 +18,6 @@ Public Class PriceLookupTests
         Next
     End Sub
 
-    Private Function Principal() As frmVisordePrecios
-        Dim f As frmVisordePrecios = Global.My.MyProject.Forms.frmVisordePrecios
-        f.Show()
-        Return f
-    End Function
-
     Private Sub Buscar(ByVal f As frmVisordePrecios, ByVal codigo As String)
         f.txtCodigo.Text = codigo
         f.cmdBuscar.PerformClick()

@@ -23,6 +23,15 @@ Friend Module Prueba
     End Function
 
     ''' <summary>
+    ''' Shows the main window, the default instance the program opens.
+    ''' </summary>
+    Function Principal() As frmVisordePrecios
+        Dim f As frmVisordePrecios = Global.My.MyProject.Forms.frmVisordePrecios
+        f.Show()
+        Return f
+    End Function
+
+    ''' <summary>
     ''' Pumps window messages until the condition holds or the time is up.
     ''' </summary>
     Function Esperar(ByVal condicion As Func(Of Boolean), Optional ByVal segundos As Double = 10) As Boolean

@@ -79,12 +79,6 @@ Public Class WindowsTests
         If fallo IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(fallo).Throw()
     End Sub
 
-    Private Function Principal() As frmVisordePrecios
-        Dim f As frmVisordePrecios = Global.My.MyProject.Forms.frmVisordePrecios
-        f.Show()
-        Return f
-    End Function
-
     <Fact>
     Public Sub ParametrosGuardaAplicaYActualizaDepositos()
         Dim f As frmVisordePrecios = Principal()
