@@ -249,6 +249,7 @@ Public Class frmActivarSistema
 
             variable = ""
             variable = oStreamReader.ReadLine
+            oStreamReader.Close()
             obj = JsonConvert.DeserializeObject(variable)
             fact = ""
             fv = ""

@@ -169,6 +169,7 @@ Public Class frmConectarBD
                 Dim Paso As Integer = 0
 
                 VariableWEBNet = MyStreamReader.ReadLine
+                MyStreamReader.Close()
 
                 Dim objectJson As Object = JsonConvert.DeserializeObject(Of Object)(VariableWEBNet)
 
@@ -243,6 +244,7 @@ Public Class frmConectarBD
             Dim Paso As Integer = 0
 
             VariableWEBNet = MyStreamReader.ReadLine
+            MyStreamReader.Close()
 
             Dim objectJson As Object = JsonConvert.DeserializeObject(Of Object)(VariableWEBNet)
 

@@ -3,7 +3,7 @@
 
 Answers at the host of UrlWeb (point portal-activacion.example at 127.0.0.1 in /etc/hosts):
   GET /BuscarDatosCanal?login=X  sign-in service: a one-line JSON array with the user's
-                                 id_usuario, nombre, mail, telefonocel ([] for an unknown login)
+                                 id_usuario, nombre, mail, telefonocel (404 for an unknown login)
   GET /GuardarLicencia?...       licence server: always refuses, granting no licence ([])
 
     python3 stubs/portal/server.py [--port 80]
@@ -27,7 +27,10 @@ class Handler(BaseHTTPRequestHandler):
         query = parse_qs(url.query)
         if url.path == '/BuscarDatosCanal':
             user = USERS.get(query.get('login', [''])[0].strip().lower())
-            answer = [user] if user else []
+            if not user:
+                self.send_error(404)
+                return
+            answer = [user]
         elif url.path == '/GuardarLicencia':
             answer = []
         else:

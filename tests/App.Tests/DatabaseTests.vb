@@ -79,6 +79,9 @@ Public Class DatabaseTests
             f.txtUsuarioGranGardano.Text = "sa"
             f.txtPasswordGranGardano.Text = "Visor2026"
             f.cmdProbar.PerformClick()
+            f.txtLogin.Text = "nadie" ' a login the portal doesn't hold is a bad one
+            f.cmdLogin.PerformClick()
+            Assert.Equal({"Visor", "Sistemas"}, avisos) ' Probar's success, then the bad login
             f.txtLogin.Text = "demo"
             f.cmdLogin.PerformClick()
 
@@ -89,10 +92,14 @@ Public Class DatabaseTests
             f.Hide()
             BuscarDatosSaint()
             a.Show()
-            a.cmdBuscarActivacion.PerformClick()
+            For vez As Integer = 3 To 5 ' each request frees its connection: none waits for one
+                Dim tiempo As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+                a.cmdBuscarActivacion.PerformClick()
 
-            Assert.Equal("Sistemas", avisos.Last)
-            Assert.True(a.cmdBuscarActivacion.Enabled) ' given back only when the registration failed
+                Assert.InRange(tiempo.Elapsed.TotalSeconds, 0, 20)
+                Assert.Equal(vez, avisos.Count)
+                Assert.True(a.cmdBuscarActivacion.Enabled) ' given back only when the registration failed
+            Next
         Finally
             reloj.Stop()
             f.Hide() ' closing it would end the process, as its FormClosing does
