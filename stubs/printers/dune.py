@@ -7,8 +7,9 @@ the public API list, registered apps, instances and commands of mainApp and main
 commands the code calls (ControlPanel getExperience, ApplicationEngine getTheme, KeyHandler
 setKeyPress/getSupportedKeys, SystemScheduler shutdown, Cdm get of the identity resource) and the
 QML test server operations ("SpiceTestServer PUB_<op> {json}"). Each device keeps a blank PNG of
-its panel's size for screenshots. Keys, clicks, wheel turns, typed text and shutdowns are kept in a
-log: GET http://<ip>:8099/log gives it as JSON, POST .../log/clear empties it.
+its panel's size for screenshots. Keys, clicks, wheel turns, typed text, shutdowns and the wake (the
+SNMP SET of the sleep mode OID to 1) are kept in a log: GET http://<ip>:8099/log gives it as JSON,
+POST .../log/clear empties it.
 """
 import base64
 import json
@@ -100,6 +101,11 @@ class Device:
             return self.test_server(w[1][4:], json.loads(w[2]) if len(w) > 2 and w[2].startswith("{") else w[2:])
         raise KeyError(command)
 
+    def on_set(self, oid, value):
+        if oid == oids.SLEEP_MODE and value == 1:
+            with self.lock:
+                self.log.append({"op": "wake"})
+
     def test_server(self, op, request):
         if op == "screenshotOperation":
             return json.dumps({"status": "Success", "message": base64.b64encode(self.screenshot).decode()})
@@ -175,5 +181,5 @@ def start(ip, variant):
     n = ip.split(".")[-1]
     # device id ends in .5: the Dune branch of the device factories
     snmp.start_snmp(ip, oids.device_table("1.3.6.1.4.1.32473.2.%s.5" % n, "Dune %s stand-in" % variant,
-                                          "DN-" + n, "DNSN%s0001" % n, "DN.5.6.0", "20240301"))
+                                          "DN-" + n, "DNSN%s0001" % n, "DN.5.6.0", "20240301"), device.on_set)
     return device

@@ -128,6 +128,16 @@ namespace Visor.Tests
             Assert.Equal("1", (string)shutdown["arg"]);
         }
 
+        [Theory]
+        [InlineData(Dial)]
+        [InlineData(Workflow)]
+        public void WakeDevice_SetsTheSleepModeOverSnmp(string address)
+        {
+            Connect(address).WakeDevice();
+
+            Assert.Equal("wake", (string)Log(address).Last()["op"]);
+        }
+
         private static RemoteController Connect(string address)
         {
             Clear(address);

@@ -47,6 +47,14 @@ namespace Visor.Tests
         }
 
         [Fact]
+        public void DeviceFactory_WrongPassword_ThrowsDeviceSecurityException()
+        {
+            var ex = Assert.Throws<DeviceSecurityException>(() => DeviceFactory.Create(Omni, "wrong"));
+
+            Assert.Equal("Admin password for device at " + Omni + " is not valid.", ex.Message);
+        }
+
+        [Fact]
         public void GetScreenCapture_ReturnsThePanelImage()
         {
             using (Image image = Connect(Omni).GetScreenCapture())

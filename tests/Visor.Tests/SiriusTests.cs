@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
 using System.Net;
@@ -97,12 +98,27 @@ namespace Visor.Tests
         }
 
         [Fact]
-        public void TestServiceOff_TheFirstRefusedCallSwitchesItOn()
+        public void TestServiceOff_TheFirstRefusedCallSwitchesItOn_AndLogsNoError()
         {
-            // UIv2's stand-in starts with its test service disabled.
-            Connect(UIv2).WakeDevice();
+            // A fresh UIv2 stand-in starts with its test service disabled.
+            const string fresh = "127.0.0.121";
+            var errors = new List<string>();
+            EventHandler<LogEventArgs> onError = (s, e) => errors.Add(e.Message.ToString());
+            Logger.OnError += onError;
+            try
+            {
+                using (new StandIn("-c \"import sys, threading, sirius; sirius.start(sys.argv[1], 'UIV2'); print('ready', flush=True); threading.Event().wait()\" " + fresh))
+                {
+                    Connect(fresh).WakeDevice();
 
-            Assert.Contains(Log(UIv2), e => (string)e["op"] == "TestServiceConfig" && (string)e["state"] == "enabled");
+                    Assert.Contains(Log(fresh), e => (string)e["op"] == "TestServiceConfig" && (string)e["state"] == "enabled");
+                }
+            }
+            finally
+            {
+                Logger.OnError -= onError;
+            }
+            Assert.DoesNotContain(errors, m => m.Contains(fresh));
         }
 
         [Fact]

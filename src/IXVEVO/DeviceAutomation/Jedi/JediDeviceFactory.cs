@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Diagnostics.CodeAnalysis;
+using System.Net;
 using System.Net.Http;
 using System.ServiceModel;
 using System.ServiceModel.Security;
@@ -80,7 +81,7 @@ namespace IXVEVO.DeviceAutomation.Jedi
                 LogException(address, ex);
                 throw new DeviceInvalidOperationException(ex.Message);
             }
-            catch (MessageSecurityException ex)
+            catch (Exception ex) when (ex is MessageSecurityException || (ex as WebException)?.Response is HttpWebResponse response && response.StatusCode == HttpStatusCode.Unauthorized)
             {
                 LogException(address, ex);
                 throw new DeviceSecurityException("Admin password for device at " + address + " is not valid.", ex);

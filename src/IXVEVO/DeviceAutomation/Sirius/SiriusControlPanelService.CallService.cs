@@ -41,16 +41,16 @@ namespace IXVEVO.DeviceAutomation.Sirius
 			}
 			catch (Exception ex) when (LedmFailure.IsTransportFailure(ex))
 			{
-				LogException(ex);
-
 				// A refused call may mean the test service is off. It is switched on and the call
-				// repeated once; the nested calls pass false, so they never retry again.
+				// repeated once; the nested calls pass false, so they never retry again, and log
+				// their own failure. Only a call that fails for good is logged.
 				if (allowRetry && LedmFailure.IsRefusal(ex) && !CallService(n => n.GetConfigState(), false))
 				{
 					CallService(n => { n.SetConfigState(true); return true; }, false);
 					return CallService(action, false);
 				}
 
+				LogException(ex);
 				throw LedmFailure.Translate(ex, "Sirius Test UI", _address);
 			}
 		}

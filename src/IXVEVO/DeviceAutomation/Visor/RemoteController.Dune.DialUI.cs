@@ -109,6 +109,7 @@ namespace IXVEVO.DeviceAutomation.Visor
 
         public override void WakeDevice()
         {
+            _device.PowerManagement.Wake();
         }
     }
 }

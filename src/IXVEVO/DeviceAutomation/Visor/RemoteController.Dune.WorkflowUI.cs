@@ -134,6 +134,7 @@ namespace IXVEVO.DeviceAutomation.Visor
 
         public override void WakeDevice()
         {
+            _device.PowerManagement.Wake();
         }
     }
 }
