@@ -107,7 +107,7 @@ namespace Visor.Tests
             Logger.OnError += onError;
             try
             {
-                using (new StandIn("-c \"import sys, threading, sirius; sirius.start(sys.argv[1], 'UIV2'); print('ready', flush=True); threading.Event().wait()\" " + fresh))
+                using (new StandIn("host.py sirius:UIV2=" + fresh))
                 {
                     Connect(fresh).WakeDevice();
 

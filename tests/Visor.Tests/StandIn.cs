@@ -26,7 +26,12 @@ namespace Visor.Tests
                 WorkingDirectory = Path.Combine(RepositoryRoot(), "stubs", "printers")
             };
             _process = Process.Start(start);
-            Assert.Equal("ready", _process.StandardOutput.ReadLine());
+            string line;
+            do
+            {
+                line = _process.StandardOutput.ReadLine(); // host.py first names each device it starts
+            } while (line != null && line != "ready");
+            Assert.Equal("ready", line);
         }
 
         /// <summary>
