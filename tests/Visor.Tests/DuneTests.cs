@@ -89,11 +89,11 @@ namespace Visor.Tests
         [Fact]
         public void Type_Workflow_TypesIntoTheFocusedField()
         {
-            Connect(Workflow).Type("a b");
+            Connect(Workflow).Type("a \"b\" c:\\d\\");
 
             JToken keys = Log(Workflow).Last();
             Assert.Equal("SpiceTextField[activeFocus=true]", (string)keys["selector"]);
-            Assert.Equal("a b", (string)keys["text"]);
+            Assert.Equal("a \"b\" c:\\d\\", (string)keys["text"]);
         }
 
         [Fact]

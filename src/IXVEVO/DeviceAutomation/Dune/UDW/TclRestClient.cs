@@ -21,9 +21,8 @@ namespace IXVEVO.DeviceAutomation.Dune.UDW
         public string Execute (string script, int timeOut = 15)
         {
             JObject bodyJson = new JObject();
-            // Line breaks are removed and \" is turned back into a bare quote before sending, so
-            // callers cannot rely on either one reaching the device.
-            script = script.Replace("\n", "").Replace("\r", "").Replace("\\\"", "\"");
+            // Line breaks are removed before sending, so callers cannot rely on them reaching the device.
+            script = script.Replace("\n", "").Replace("\r", "");
             bodyJson.Add("version", "1.0.0");
             bodyJson.Add("targetService", _target);
             bodyJson.Add("blocking", true);
