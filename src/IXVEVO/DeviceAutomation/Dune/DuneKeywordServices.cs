@@ -164,6 +164,7 @@ namespace IXVEVO.DeviceAutomation.Dune
             {DuneHardKey.AsciiCircum, DuneGenericKeyCode.keyAsciiCircum},
             {DuneHardKey.spaceKey, DuneGenericKeyCode.spaceKey},
             {DuneHardKey.enterKey, DuneGenericKeyCode.enterKey},
+            {DuneHardKey.Ellipse, DuneGenericKeyCode.keyUnknown},
             {DuneHardKey.Unknown, DuneGenericKeyCode.keyUnknown}
         };
 
