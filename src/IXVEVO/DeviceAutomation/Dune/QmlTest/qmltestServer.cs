@@ -564,11 +564,10 @@ namespace IXVEVO.DeviceAutomation.Dune.QmlTest
 
                 object result = function(argument);
                 Logger.Debug(string.Format("result is {0}", result));
-                // The result's ToString() is compared with object.Equals against condition, so
-                // only a string condition can match. A boxed bool or int condition never matches,
-                // and the wait then times out. A null result throws NullReferenceException, which
-                // this loop does not catch.
-                if (result.ToString().Equals(condition))
+                // The result's ToString() is compared with the condition's ToString(), so a string,
+                // bool or int condition can match. A null result throws NullReferenceException,
+                // which this loop does not catch.
+                if (condition != null && result.ToString().Equals(condition.ToString()))
                 {
                     break;
                 }
