@@ -125,8 +125,8 @@ namespace IXVEVO.DeviceAutomation.Dune.UDW
             {
                 // Verify app is still there
                 var result = client.Execute("SystemScheduler PUB_isProcessSchedulerRegistered " + item.Key);
-                // Throws if the reply is not an integer.
-                int appIsThere = Int32.Parse(result.Trim());
+                // Throws if the reply does not start with an integer (text after ':' is ignored).
+                int appIsThere = Int32.Parse(result.Trim().Split(':')[0].Trim());
 
                 // Note that this won't work for 2.2a-x86 images because threadx isn't registered
                 // We check for the command udw.threadX.PUB_execute using "SystemSchedulerUw_isProcessSchedulerRegistered commandStr" intead of PUB_isProcessSchedulerRegistered
