@@ -78,7 +78,7 @@ class Device:
         if w[:2] == ["Framework", "getPublicUdwApi"]:
             return public_api()
         if w[:2] == ["Framework", "PUB_getInstances"]:
-            return " ".join("{%s %sUw}" % (inst, inst) for inst in APPS.get(app, (0, []))[1])
+            return " ".join("{%sUw %s}" % (inst, inst) for inst in APPS.get(app, (0, []))[1])
         if w[:2] == ["SystemScheduler", "PUB_shutdown"] and app == "mainApp":
             self.log.append({"op": "shutdown", "arg": w[2]})
             return "OK"

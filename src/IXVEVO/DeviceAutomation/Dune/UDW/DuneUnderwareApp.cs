@@ -41,7 +41,7 @@ namespace IXVEVO.DeviceAutomation.Dune.UDW
                 var res = _client.Execute("Framework PUB_getInstances");
                 // This will return "{Helper Helper2} {SyncPipe HelperPipe2} {SyncPipe HelperPipe3}"
                 Regex rx = new Regex("{([a-zA-Z0-9_]+) ([a-zA-Z0-9_]+)}", RegexOptions.None);
-                // Each "{A B}" pair is keyed by its second word, and the first word is added to
+                // Each "{A B}" pair is keyed by its first word, and the second word is added to
                 // the list under that key.
                 MatchCollection matches = rx.Matches(res);
                 foreach (Match match in matches)
@@ -49,11 +49,11 @@ namespace IXVEVO.DeviceAutomation.Dune.UDW
                     var instance = match.Value.Trim('{').Trim('}');
                     var compName = instance.Split(' ')[0];
                     var instName = instance.Split(' ')[1];
-                    if (!udwComponents.ContainsKey(instName))
+                    if (!udwComponents.ContainsKey(compName))
                     {
-                        udwComponents[instName] = new List<string>();
+                        udwComponents[compName] = new List<string>();
                     }
-                    udwComponents[instName].Add(compName);
+                    udwComponents[compName].Add(instName);
                 }
 
                 // Now, get all the commands
