@@ -145,10 +145,10 @@ namespace IXVEVO.DeviceAutomation.Dune.UDW
             var script = aTypes.Count == 0 ? _instance + " PUB_" + name : _instance + " PUB_" + name + " " + string.Join(" ", args.Select(arg => QuoteTclWord(arg)));
             var result = _client.Execute(script);
             Logger.Debug("Method execution result : " + result);
-            // Only a "0" result becomes false for bool; any other bool result, and every other
-            // type, comes back as the raw result string.
-            if (rType != null && rType.Equals(typeof(Boolean)) && result.Equals("0"))
-                return (object)false;
+            // A bool result becomes false for "0" and true otherwise; every other type comes
+            // back as the raw result string.
+            if (rType != null && rType.Equals(typeof(Boolean)))
+                return (object)!result.Equals("0");
             else 
                 return rType != null ? (object)result : null;
         }
