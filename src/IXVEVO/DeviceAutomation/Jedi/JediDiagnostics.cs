@@ -175,7 +175,19 @@ namespace IXVEVO.DeviceAutomation.Jedi
             // connection.
             if (_diagnostics.IsValueCreated)
             {
-                _diagnostics.Value.Close();
+                DiagnosticsClient client = _diagnostics.Value;
+                try
+                {
+                    client.Close();
+                }
+                catch (CommunicationException)
+                {
+                    client.Abort();
+                }
+                catch (TimeoutException)
+                {
+                    client.Abort();
+                }
             }
         }
     }
