@@ -578,9 +578,10 @@ namespace IXVEVO.DeviceAutomation.Jedi.OmniUserInteraction
         public void TypeOnVirtualKeyboard(string text, bool continueOnError)
         {
             var continueOnErrorString = continueOnError ? "true" : "false";
-            // The text goes unescaped inside single quotes while the flag is sent as a bare
-            // JavaScript boolean literal.
-            var command = "typeOnVirtualKeyboard('" + text + "', " + continueOnErrorString + ")";
+            // The text goes inside single quotes with backslashes and single quotes escaped, while
+            // the flag is sent as a bare JavaScript boolean literal.
+            var escapedText = text?.Replace("\\", "\\\\").Replace("'", "\\'");
+            var command = "typeOnVirtualKeyboard('" + escapedText + "', " + continueOnErrorString + ")";
 
             ExecuteOmniTesterCommand(command);
         }
