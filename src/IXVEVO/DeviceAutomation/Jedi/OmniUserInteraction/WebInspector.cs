@@ -234,14 +234,17 @@ namespace IXVEVO.DeviceAutomation.Jedi.OmniUserInteraction
                 var wasException = response.ContainsKey("wasThrown") && (bool)response["wasThrown"];
                 if (wasException)
                 {
-                    // Falls back to className when there is no description; if neither key exists,
-                    // description stays null and ToString throws NullReferenceException.
+                    // Falls back to className when there is no description, then to the thrown
+                    // value; if none is present, the message is empty.
                     if (!resultContent.TryGetValue("description", out object description))
                     {
-                        resultContent.TryGetValue("className", out description);
+                        if (!resultContent.TryGetValue("className", out description))
+                        {
+                            resultContent.TryGetValue("value", out description);
+                        }
                     }
 
-                    var message = description.ToString();
+                    var message = description?.ToString() ?? string.Empty;
                     if (message.StartsWith("Error: ", StringComparison.OrdinalIgnoreCase))
                     {
                         // Strips the seven-character "Error: " prefix, e.g. "Error: bad id"
