@@ -32,9 +32,8 @@ namespace IXVEVO.DeviceAutomation.Jedi.OmniUserInteraction
         /// <returns>Returned value, or null if no value returned from script session.</returns>
         public string GetValue()
         {
-            // A missing "value" key throws KeyNotFoundException, and a JSON null throws
-            // NullReferenceException; neither returns null.
-            var retValue = _result["value"].ToString();
+            // A missing "value" key or a JSON null both return null.
+            var retValue = _result.TryGetValue("value", out var value) ? value?.ToString() : null;
 
             return retValue;
         }
