@@ -145,18 +145,17 @@ namespace IXVEVO.DeviceAutomation.Jedi.WebServices
 
         /// <summary>
         /// <para>Gets the value of the element.</para>
+        /// <para>XmlText makes the string the element's text content, so new Locale("en-US")
+        /// serialises as a Locale element whose text is en-US, with no child element.</para>
         /// </summary>
+        [System.Xml.Serialization.XmlText]
         public string Value
         {
             get { return _value; }
+            set { _value = value; }
         }
 
-        /// <summary>
-        /// XmlText makes the string the element's text content, so new Locale("en-US") serialises
-        /// as a Locale element whose text is en-US, with no child element.
-        /// </summary>
-        [System.Xml.Serialization.XmlText]
-        private readonly string _value;
+        private string _value;
 
         #endregion
 
