@@ -268,7 +268,8 @@ namespace IXVEVO.DeviceAutomation.Oz
           // Waits up to 3 s for the Shift state to differ from its value before the press. Reading
           // the layout earlier could still return the unshifted labels.
           Wait.ForChange(() => { return GetWidgets().Find("Shift").State; }, shift.State, TimeSpan.FromSeconds(3));
-          buttons = GetWidgets().OfType(WidgetType.Button);
+          widgets = GetWidgets();
+          buttons = widgets.OfType(WidgetType.Button);
           button = buttons.FirstOrDefault((n) => { return n.Text == c.ToString(); });
 
           if (button == null)
@@ -405,7 +406,7 @@ namespace IXVEVO.DeviceAutomation.Oz
 
         // A thumb within 2 px below the up arrow counts as the top. At that point both directions
         // have been searched.
-        if (scrollBar.Location.Y <= (up.Location.Y + up.Size.Height + 2))
+        if (!direction && scrollBar.Location.Y <= (up.Location.Y + up.Size.Height + 2))
         {
           return null;
         }
