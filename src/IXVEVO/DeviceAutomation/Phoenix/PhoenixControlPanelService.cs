@@ -482,7 +482,19 @@ namespace IXVEVO.DeviceAutomation.Phoenix
             // close it.
             if( _remoteControlPanel.IsValueCreated )
             {
-                _remoteControlPanel.Value.Close();
+                var client = _remoteControlPanel.Value;
+                try
+                {
+                    client.Close();
+                }
+                catch( CommunicationException )
+                {
+                    client.Abort();
+                }
+                catch( TimeoutException )
+                {
+                    client.Abort();
+                }
             }
         }
     }
