@@ -37,6 +37,7 @@ namespace IXVEVO.DeviceAutomation
             using (var stream = new MemoryStream())
             {
                 stream.Write(screenData, 0, screenData.Length);
+                stream.Position = 0;
                 return FromStream(stream);
             }
         }
@@ -67,7 +68,7 @@ namespace IXVEVO.DeviceAutomation
                     // Copy line by line because there's padding
                     for (int row = 0; row < bitmap.Height; row++)
                     {
-                        IntPtr rowStartPosition = new IntPtr(bitmapData.Scan0.ToInt32() + bitmapData.Stride * row);
+                        IntPtr rowStartPosition = new IntPtr(bitmapData.Scan0.ToInt64() + (long)bitmapData.Stride * row);
                         Marshal.Copy(screenData, row * bitmap.Width * 3, rowStartPosition, bitmap.Width * 3);
                     }
                 }
