@@ -109,7 +109,7 @@ namespace IXVEVO.DeviceAutomation.Sirius.Rest
                 new XElement(
                     _testNamespace + "Action",
                     new XElement(_testNamespace + "Type", action),
-                    value != null ? new XElement("Value", value) : null));
+                    value != null ? new XElement(_testNamespace + "Value", value) : null));
 
             LedmPut("TestService/UI/ScreenInfo", payload);
         }
