@@ -256,8 +256,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
         /// <param name="waitTime">The time to wait for the widget.</param>
         public Widget WaitForWidget(string widgetId, TimeSpan waitTime)
         {
-            // waitTime is not forwarded, so this behaves the same as the single-argument overload.
-            var widget = _controlPanelService.WaitForWidget(widgetId);
+            var widget = _controlPanelService.WaitForWidget(widgetId, waitTime);
             return widget;
         }
 
