@@ -274,8 +274,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
         /// <param name="waitTime">The time to wait for the widget.</param>
         public Widget WaitForWidget(string widgetId, TimeSpan waitTime)
         {
-            // waitTime is not forwarded, so this behaves the same as the single-argument overload.
-            var widget = _controlPanelService.WaitForWidget(widgetId);
+            var widget = _controlPanelService.WaitForWidget(widgetId, waitTime);
             return widget;
         }
 
@@ -371,8 +370,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
         [Obsolete("This method is obsolete.  Use WaitForScreenLabel(String, StringMatch, TimeSpan) instead.")]
         public bool WaitForActiveScreenLabel(string label, TimeSpan waitTime)
         {
-            // waitTime is not forwarded here, so the service's own timeout applies.
-            var matchFound = _controlPanelService.WaitForActiveScreenLabel(label);
+            var matchFound = _controlPanelService.WaitForActiveScreenLabel(label, waitTime);
             return matchFound;
         }
 
@@ -445,9 +443,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
         /// <returns></returns>
         public bool WaitForScreenLabel(string screenLabel, TimeSpan waitTime)
         {
-            // waitTime is not forwarded, so this behaves the same as
-            // WaitForScreenLabel(screenLabel).
-            var matchFound = _controlPanelService.WaitForScreenLabel(screenLabel);
+            var matchFound = _controlPanelService.WaitForScreenLabel(screenLabel, waitTime);
             return matchFound;
         }
 
@@ -474,8 +470,7 @@ namespace IXVEVO.DeviceAutomation.Sirius
         /// <returns></returns>
         public bool WaitForScreenLabel(string screenLabel, StringMatch match, TimeSpan waitTime)
         {
-            // Only the match type is forwarded; waitTime is not.
-            var matchFound = _controlPanelService.WaitForScreenLabel(screenLabel, match);
+            var matchFound = _controlPanelService.WaitForScreenLabel(screenLabel, match, waitTime);
             return matchFound;
         }
 
