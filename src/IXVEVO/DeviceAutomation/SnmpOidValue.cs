@@ -278,10 +278,11 @@ namespace IXVEVO.DeviceAutomation
             // usually the member with value 0.
             if (type.IsEnum)
             {
-                // Enum.IsDefined needs Value to be of the enum's underlying type. For example, an
-                // Int32 value works for an int-based enum, but a UInt32 Counter32 value throws.
-                value = Enum.IsDefined(type, Value)
-                    ? (T)Enum.ToObject(type, Value)
+                // Enum.IsDefined needs Value to be of the enum's type or underlying type, so a
+                // numeric Value, such as a UInt32 Counter32 value, is first turned into the enum.
+                var enumValue = Value == null || Value is string ? Value : Enum.ToObject(type, Value);
+                value = enumValue != null && Enum.IsDefined(type, enumValue)
+                    ? (T)Enum.ToObject(type, enumValue)
                     : default(T);
             }
             else
@@ -299,13 +300,15 @@ namespace IXVEVO.DeviceAutomation
         /// </summary>
         /// <returns>
         ///     Returns a byte array starting after
-        ///     two length bytes.
+        ///     the type and length bytes.
         /// </returns>
         public byte[] ToBytes()
         {
-            // The two skipped bytes are the encoded type and length header. This holds only while
-            // the length fits in one byte, that is, for content under 128 bytes.
-            var bytes = SnmpVariable.Data.ToBytes().Skip(2).ToArray();
+            // The skipped bytes are the encoded type and length header. A length of 128 or more
+            // takes extra length bytes, whose count is in the low bits of the first length byte.
+            var raw = SnmpVariable.Data.ToBytes();
+            var headerLength = (raw[1] & 0x80) == 0 ? 2 : 2 + (raw[1] & 0x7F);
+            var bytes = raw.Skip(headerLength).ToArray();
             return bytes;
         }
     }
