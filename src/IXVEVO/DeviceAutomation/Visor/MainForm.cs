@@ -288,8 +288,7 @@ namespace IXVEVO.DeviceAutomation.Visor
         }
 
         /// <summary>
-        /// Special keys were sent by KeyDown; char.IsSpecialKey would also drop '%', '&amp;', '\''
-        /// and '(', whose codes equal the arrow keys, so only control characters are skipped.
+        /// Special keys were sent by KeyDown, so control characters are skipped.
         /// </summary>
         private void KeyboardBox_KeyPress(object sender, KeyPressEventArgs e)
         {

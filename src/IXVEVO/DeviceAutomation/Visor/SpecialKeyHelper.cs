@@ -36,7 +36,7 @@ namespace IXVEVO.DeviceAutomation.Visor
         /// </summary>
         public static bool IsSpecialKey(this char character)
         {
-            return ((Keys)character).GetSpecialKey() != SpecialKey.None;
+            return char.IsControl(character) && ((Keys)character).GetSpecialKey() != SpecialKey.None;
         }
     }
 }
