@@ -1019,7 +1019,19 @@ namespace IXVEVO.DeviceAutomation.Jedi
 
             if (_controlPanel.IsValueCreated)
             {
-                _controlPanel.Value.Close();
+                var client = _controlPanel.Value;
+                try
+                {
+                    client.Close();
+                }
+                catch (CommunicationException)
+                {
+                    client.Abort();
+                }
+                catch (TimeoutException)
+                {
+                    client.Abort();
+                }
             }
         }
     }
