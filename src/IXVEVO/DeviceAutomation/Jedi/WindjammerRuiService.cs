@@ -1132,7 +1132,19 @@ namespace IXVEVO.DeviceAutomation.Jedi
             // device, only to close it. An instance that was never used closes nothing.
             if (_remoteUserInterface.IsValueCreated)
             {
-                _remoteUserInterface.Value.Close();
+                var client = _remoteUserInterface.Value;
+                try
+                {
+                    client.Close();
+                }
+                catch (System.ServiceModel.CommunicationException)
+                {
+                    client.Abort();
+                }
+                catch (TimeoutException)
+                {
+                    client.Abort();
+                }
             }
         }
 
