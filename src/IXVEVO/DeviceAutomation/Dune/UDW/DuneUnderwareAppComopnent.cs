@@ -165,8 +165,7 @@ namespace IXVEVO.DeviceAutomation.Dune.UDW
                 // Line breaks are dropped because the client strips them from scripts anyway.
                 if (ch == '\r' || ch == '\n')
                     continue;
-                // A quote is written as the octal escape \042, since the client turns \" back into
-                // a bare quote.
+                // A quote is written as the octal escape \042.
                 if (ch == '"')
                     quoted.Append("\\042");
                 else if (char.IsLetterOrDigit(ch) || ch == '_' || ch == '-' || ch == '.')
