@@ -175,19 +175,7 @@ namespace IXVEVO.DeviceAutomation.Jedi
             // connection.
             if (_diagnostics.IsValueCreated)
             {
-                DiagnosticsClient client = _diagnostics.Value;
-                try
-                {
-                    client.Close();
-                }
-                catch (CommunicationException)
-                {
-                    client.Abort();
-                }
-                catch (TimeoutException)
-                {
-                    client.Abort();
-                }
+                _diagnostics.Value.CloseOrAbort();
             }
         }
     }

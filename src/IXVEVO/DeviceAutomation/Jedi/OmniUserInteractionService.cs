@@ -1019,19 +1019,7 @@ namespace IXVEVO.DeviceAutomation.Jedi
 
             if (_controlPanel.IsValueCreated)
             {
-                var client = _controlPanel.Value;
-                try
-                {
-                    client.Close();
-                }
-                catch (CommunicationException)
-                {
-                    client.Abort();
-                }
-                catch (TimeoutException)
-                {
-                    client.Abort();
-                }
+                _controlPanel.Value.CloseOrAbort();
             }
         }
     }

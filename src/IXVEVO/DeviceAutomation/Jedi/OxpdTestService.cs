@@ -131,22 +131,7 @@ namespace IXVEVO.DeviceAutomation.Jedi
         public void Dispose()
         {
             // Checking IsValueCreated avoids creating a client just to close it.
-            if (_oxpdTest.IsValueCreated)
-            {
-                var client = _oxpdTest.Value;
-                try
-                {
-                    client.Close();
-                }
-                catch (System.ServiceModel.CommunicationException)
-                {
-                    client.Abort();
-                }
-                catch (TimeoutException)
-                {
-                    client.Abort();
-                }
-            }
+            if (_oxpdTest.IsValueCreated) _oxpdTest.Value.CloseOrAbort();
         }
 
         private static readonly Dictionary<JediHardKey, KeyCode> _hardKeyMap = new Dictionary<JediHardKey, KeyCode>

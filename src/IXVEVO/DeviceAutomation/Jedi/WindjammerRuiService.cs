@@ -1132,19 +1132,7 @@ namespace IXVEVO.DeviceAutomation.Jedi
             // device, only to close it. An instance that was never used closes nothing.
             if (_remoteUserInterface.IsValueCreated)
             {
-                var client = _remoteUserInterface.Value;
-                try
-                {
-                    client.Close();
-                }
-                catch (System.ServiceModel.CommunicationException)
-                {
-                    client.Abort();
-                }
-                catch (TimeoutException)
-                {
-                    client.Abort();
-                }
+                _remoteUserInterface.Value.CloseOrAbort();
             }
         }
 

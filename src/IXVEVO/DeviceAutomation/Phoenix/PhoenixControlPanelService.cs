@@ -482,19 +482,7 @@ namespace IXVEVO.DeviceAutomation.Phoenix
             // close it.
             if( _remoteControlPanel.IsValueCreated )
             {
-                var client = _remoteControlPanel.Value;
-                try
-                {
-                    client.Close();
-                }
-                catch( CommunicationException )
-                {
-                    client.Abort();
-                }
-                catch( TimeoutException )
-                {
-                    client.Abort();
-                }
+                _remoteControlPanel.Value.CloseOrAbort();
             }
         }
     }
