@@ -127,6 +127,8 @@ Module ModulePrincipal
         objStreamWriter.WriteLine(varPrinterGuia)
         objStreamWriter.WriteLine(varPrinterEtiqueta)
         objStreamWriter.WriteLine(varPrinterReporte)
+        objStreamWriter.WriteLine(printerBalanza)
+        objStreamWriter.WriteLine(printerCom)
         objStreamWriter.Flush()
         objStreamWriter.Close()
     End Sub
@@ -146,18 +148,17 @@ Module ModulePrincipal
         Else
             Dim objStreamReader As New System.IO.StreamReader(varRutaArchivo)
 
-            BDServerTelreLia = objStreamReader.ReadLine()
-            BDNameTelreLia = objStreamReader.ReadLine()
-            BDUserTelreLia = objStreamReader.ReadLine()
-            BDpassTelreLia = desencriptador.DecryptData(objStreamReader.ReadLine())
-            BDvarParam = objStreamReader.ReadLine()
-
 
             Try
+                BDServerTelreLia = objStreamReader.ReadLine()
+                BDNameTelreLia = objStreamReader.ReadLine()
+                BDUserTelreLia = objStreamReader.ReadLine()
+                BDpassTelreLia = desencriptador.DecryptData(objStreamReader.ReadLine())
+                BDvarParam = objStreamReader.ReadLine()
 
             Catch ex As Exception
                 objStreamReader.Close()
-                My.Computer.FileSystem.DeleteFile(varRutaArchivo, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                System.IO.File.Delete(varRutaArchivo)
                 Dim frmconfigBD As New frmConectarBD
                 frmconfigBD.ShowDialog()
 

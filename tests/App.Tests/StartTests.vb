@@ -10,9 +10,13 @@ Public Class StartTests
         sql = servidor
     End Sub
 
-    <Fact>
-    Public Sub PrimeraVezSinConfiguracionAbreConectarBD()
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub SinConfiguracionLegibleAbreConectarBD(ByVal ilegible As Boolean)
         NuevoDirectorio()
+        Dim archivo As String = Environment.CurrentDirectory & "\configuracion.ini"
+        If ilegible Then File.WriteAllText(archivo, "SERVIDOR" & vbCrLf & "VISOR" & vbCrLf & "sa" & vbCrLf & "no cifrado" & vbCrLf & "0" & vbCrLf)
         ' Every way out of its dialog runs its FormClosing, which ends the process; an exception
         ' thrown from inside the dialog's loop leaves it without that.
         AlAbrirse(Of frmConectarBD)(Sub(f)
@@ -25,6 +29,7 @@ Public Class StartTests
         Application.DoEvents()
 
         Assert.Equal("frmConectarBD", abierto.Message)
+        Assert.False(File.Exists(archivo))
     End Sub
 
     <Fact>
