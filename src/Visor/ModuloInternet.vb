@@ -46,10 +46,13 @@ Module ModuloInternet
 
                 Dim oRequest As WebRequest = WebRequest.Create("http://licencias.example/" + Url)
                 oRequest.Timeout = 3000
-                Dim oResponse As WebResponse = oRequest.GetResponse()
-                Dim oStreamReader As StreamReader = New StreamReader(oResponse.GetResponseStream())
+                Using oResponse As WebResponse = oRequest.GetResponse()
+                    Using oStreamReader As StreamReader = New StreamReader(oResponse.GetResponseStream())
 
-                Return oStreamReader.ReadToEnd()
+                        Return oStreamReader.ReadToEnd()
+
+                    End Using
+                End Using
 
             End If
 
@@ -92,29 +95,31 @@ Module ModuloInternet
         Streamino.Close()
 
         ' Get the response.
-        Dim response As WebResponse = request.GetResponse()
+        Using response As WebResponse = request.GetResponse()
 
-        ' Display the status.
-        Console.WriteLine(CType(response, HttpWebResponse).StatusDescription)
+            ' Display the status.
+            Console.WriteLine(CType(response, HttpWebResponse).StatusDescription)
 
-        ' Get the stream content.
-        Streamino = response.GetResponseStream()
+            ' Get the stream content.
+            Streamino = response.GetResponseStream()
 
-        ' Open the stream using a StreamReader for easy access.
-        Dim reader As New StreamReader(Streamino)
+            ' Open the stream using a StreamReader for easy access.
+            Dim reader As New StreamReader(Streamino)
 
-        ' Read the content.
-        Dim responseFromServer As String = reader.ReadToEnd()
+            ' Read the content.
+            Dim responseFromServer As String = reader.ReadToEnd()
 
-        ' Display the content.
-        Console.WriteLine(responseFromServer)
+            ' Display the content.
+            Console.WriteLine(responseFromServer)
 
-        ' Clean up the streams.
-        reader.Close()
-        Streamino.Close()
-        response.Close()
+            ' Clean up the streams.
+            reader.Close()
+            Streamino.Close()
+            response.Close()
 
-        Return responseFromServer
+            Return responseFromServer
+
+        End Using
 
     End Function
 
@@ -282,7 +287,7 @@ Module ModuloInternet
 
                 diftiempo = Horaactual - Horatabla
 
-                If diftiempo.Minutes > 2 Or (Horatabla > Horaactual) Then
+                If diftiempo.TotalMinutes > 2 Or (Horatabla > Horaactual) Then
 
                     BaseDatos.NonQuery("UPDATE t_a_sincronizador SET estatusblo='0',hora=NULL,usuarioblo=NULL,proceso='0' WHERE proceso='" & varProceso & "'", CadenaConexTelreLia)
                     varmensaje = ""
@@ -337,6 +342,7 @@ Module ModuloInternet
         If BaseDatos.ExecuteEscalar("SELECT COUNT(*) FROM tmpmaestros" & tempDifTabla, CadenaConexTelreLia) = 0 Then
 
             varValidarSincronizacionMaestros = False
+            Cursor_Pointer = Cursors.Default
 
         Else
 
