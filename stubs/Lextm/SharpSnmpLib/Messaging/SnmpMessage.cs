@@ -93,8 +93,12 @@ namespace Lextm.SharpSnmpLib.Messaging
                 while (true)
                 {
                     var left = timeout - watch.ElapsedMilliseconds;
-                    if (left <= 0 || !socket.Poll((int)left * 1000, SelectMode.SelectRead))
+                    if (left <= 0)
                         throw new TimeoutException($"No response from {receiver} within {timeout} ms.");
+
+                    // Poll can come back early and empty (an interrupted wait under Mono): wait out the rest.
+                    if (!socket.Poll((int)left * 1000, SelectMode.SelectRead))
+                        continue;
 
                     EndPoint sender = new IPEndPoint(IPAddress.Any, 0);
                     var count = socket.ReceiveFrom(buffer, ref sender);
