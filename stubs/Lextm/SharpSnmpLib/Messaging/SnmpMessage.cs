@@ -96,7 +96,7 @@ namespace Lextm.SharpSnmpLib.Messaging
                     if (left <= 0)
                         throw new TimeoutException($"No response from {receiver} within {timeout} ms.");
 
-                    // Poll can come back early and empty (an interrupted wait under Mono): wait out the rest.
+                    // Poll may return early with nothing to read; only the clock decides the timeout.
                     if (!socket.Poll((int)left * 1000, SelectMode.SelectRead))
                         continue;
 
