@@ -123,7 +123,8 @@ Public Class frmConfiImagen
             If openFileDialogTest.ShowDialog() = DialogResult.OK Then
                 Cursor.Current = Cursors.WaitCursor
                 fileLocation = openFileDialogTest.FileName
-                Dim newImage As Image = Image.FromFile(fileLocation)
+                ' Read through memory, so the chosen file stays unlocked when it is the product's own jpg.
+                Dim newImage As Image = Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(fileLocation)))
                 Dim cargarImagen As New PictureBox
 
                 cargarImagen.Image = newImage

@@ -5,8 +5,8 @@ SOAP 1.1, one POST per call; the operation is the body's wrapper element. Reply 
 request children's namespace (Mono's WCF client reads them in urn:wsdisp; empty requests get that).
 Each device keeps a blank 24-bit image of its panel's size (raw BGR rows, top first) and a virtual
 keyboard with layouts the code switches (Nova: Shift and a footer button; MagicFrame: alpha1/123/@#$).
-Touches, moves, button presses and typed characters are kept in a log: GET http://<ip>:8099/log
-gives it as JSON, POST .../log/clear empties it.
+Touches, moves, button presses (with their SOAPAction) and typed characters are kept in a log:
+GET http://<ip>:8099/log gives it as JSON, POST .../log/clear empties it.
 """
 import base64
 import json
@@ -73,7 +73,7 @@ class Panel:
             return name
         return ""
 
-    def handle(self, op, args):
+    def handle(self, op, args, action=""):
         """Returns (reply wrapper, [(child, text)]) or None for an unknown operation."""
         with self.lock:
             if op == "ScreenDeviceCapsRequest":
@@ -108,7 +108,7 @@ class Panel:
                 name = args.get("buttonName") or ""
                 known = name in SOFT_KEYS or name in self.spec["physical"]
                 if known:
-                    self.log.append({"op": "press", "button": name})
+                    self.log.append({"op": "press", "button": name, "action": action})
                 return "cpDevicePressButtonResponseType", [("buttonName", name if known else ""),
                                                            ("delay", int(args.get("delay") or 0))]
         return None
@@ -151,7 +151,7 @@ def _handler(panel):
             for child in wrapper:
                 namespace = child.tag[1:].split("}")[0] if child.tag.startswith("{") else ""
                 args[child.tag.split("}")[-1]] = child.text
-            reply = panel.handle(op, args)
+            reply = panel.handle(op, args, (self.headers.get("SOAPAction") or "").strip('"'))
             if reply is None:
                 content = ("<s:Fault><faultcode>s:Client</faultcode><faultstring>Unknown operation %s"
                            "</faultstring></s:Fault>" % escape(op))

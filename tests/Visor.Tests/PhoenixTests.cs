@@ -98,7 +98,9 @@ namespace Visor.Tests
             Assert.False(controller.IsSupported(SpecialKey.Enter));
             controller.Press(SpecialKey.Left);
 
-            Assert.Equal("LEFT ARROW", (string)Log(MagicFrame).Last()["button"]);
+            JToken press = Log(MagicFrame).Last();
+            Assert.Equal("LEFT ARROW", (string)press["button"]);
+            Assert.Equal("urn:automation/cpDevicePressButton", (string)press["action"]);
         }
 
         private static RemoteController Connect(string address)

@@ -9,89 +9,88 @@ namespace IXVEVO.DeviceAutomation.Phoenix.RemoteControlPanel
     public interface IRemoteControlPanel
     {
         /// <summary>
-        /// With no Action and no contract namespace, WCF builds each Action from its default
-        /// namespace, the interface name and the method name, appending Response for replies;
-        /// renaming this interface or a method changes the wire action.
+        /// Each operation names the panel's urn:automation action, so renaming this interface or
+        /// a method leaves the wire action as it is.
         /// </summary>
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpDevicePressButton", ReplyAction = "urn:automation/cpDevicePressButtonResponse")]
         [XmlSerializerFormat]
         PressButtonResponse PressButton(PressButtonRequest request);
 
         /// <summary>
         /// Answers with the same PressButtonResponse type as PressButton.
         /// </summary>
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpPressVirtualButton", ReplyAction = "urn:automation/cpPressVirtualButtonResponse")]
         [XmlSerializerFormat]
         PressButtonResponse PressVirtualButton(PressVirtualButtonRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpSelectMenu", ReplyAction = "urn:automation/cpSelectMenuResponse")]
         [XmlSerializerFormat]
         SelectMenuResponse SelectMenu(SelectMenuRequest request);
 
         /// <summary>
         /// SelectMenu, SelectMenuItem and SelectListItem all share SelectMenuResponse.
         /// </summary>
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpSelectMenuItem", ReplyAction = "urn:automation/cpSelectMenuResponse")]
         [XmlSerializerFormat]
         SelectMenuResponse SelectMenuItem(SelectMenuItemRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpSelectListItem", ReplyAction = "urn:automation/cpSelectMenuResponse")]
         [XmlSerializerFormat]
         SelectMenuResponse SelectListItem(SelectListItemRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/ScreenDeviceMoveScreen", ReplyAction = "urn:automation/ScreenDeviceMoveScreenResponse")]
         [XmlSerializerFormat]
         MoveScreenResponse MoveScreen(MoveScreenRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/ScreenDeviceTouchScreen", ReplyAction = "urn:automation/ScreenDeviceTouchScreenResponse")]
         [XmlSerializerFormat]
         TouchScreenResponse TouchScreen(TouchScreenRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpGetScreenStatus", ReplyAction = "urn:automation/cpScreenStatusResponse")]
         [XmlSerializerFormat]
         ScreenStatusResponse GetScreenStatus(ScreenStatusRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpGetLedStatus", ReplyAction = "urn:automation/cpGetLedStatusResponse")]
         [XmlSerializerFormat]
         LedStatusResponse GetLedStatus(LedStatusRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpGetAvailablePhysicalButtons", ReplyAction = "urn:automation/cpGetAvailablePhysicalButtonsResponse")]
         [XmlSerializerFormat]
         AvailablePhysicalButtonsResponse GetAvailablePhysicalButtons(AvailablePhysicalButtonsRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpGetAvailableVirtualButtons", ReplyAction = "urn:automation/cpGetAvailableVirtualButtonsResponse")]
         [XmlSerializerFormat]
         AvailableVirtualButtonsResponse GetAvailableVirtualButtons(AvailableVirtualButtonsRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpGetAvailableMenuBars", ReplyAction = "urn:automation/cpGetAvailableMenuBarsResponse")]
         [XmlSerializerFormat]
         AvailableMenuBarsResponse GetAvailableMenuBars(AvailableMenuBarsRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpGetAvailableMenus", ReplyAction = "urn:automation/cpGetAvailableMenusResponse")]
         [XmlSerializerFormat]
         AvailableMenusResponse GetAvailableMenus(AvailableMenusRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpGetAvailableIcons", ReplyAction = "urn:automation/cpGetAvailableIconsResponse")]
         [XmlSerializerFormat]
         AvailableIconsResponse GetAvailableIcons(AvailableIconsRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpGetAvailableWidgets", ReplyAction = "urn:automation/cpGetAvailableWidgetsResponse")]
         [XmlSerializerFormat]
         AvailableWidgetsResponse GetAvailableWidgets(AvailableWidgetsRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpGetAvailableAnimations", ReplyAction = "urn:automation/cpGetAvailableAnimationsResponse")]
         [XmlSerializerFormat]
         AvailableAnimationsResponse GetAvailableAnimations(AvailableAnimationsRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/cpGetLocStrings", ReplyAction = "urn:automation/cpGetLocStrings")]
         [XmlSerializerFormat]
         LocalizedStringsResponse GetLocalizedStrings(LocalizedStringsRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/ScreenDeviceGetDisplayInfo", ReplyAction = "urn:automation/ScreenDeviceGetDisplayInfoResponse")]
         [XmlSerializerFormat]
         DisplayInfoResponse GetDisplayInfo(DisplayInfoRequest request);
 
-        [OperationContract]
+        [OperationContract(Action = "urn:automation/ScreenDeviceRetrieveImageRequest", ReplyAction = "urn:automation/ScreenDeviceRetrieveImageRequestResponse")]
         [XmlSerializerFormat]
         RetrieveImageResponse RetrieveImage(RetrieveImageRequest request);
     }
